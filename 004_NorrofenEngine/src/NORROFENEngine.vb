@@ -1,0 +1,140 @@
+Imports System.Runtime.Remoting
+Imports gfCore
+
+
+Public Class NORROFENEngine
+
+	Public Event ServerMessage(ByVal sMessage As String)
+	Private WithEvents moTaskManager As gfCore.gfTaskManager
+
+	Private moChannel As Object
+
+	Public Sub StartEngine()
+
+		Try
+
+			System.Threading.Thread.CurrentThread.Name = "NORROFEN Engine"
+
+			'****************************************************************************
+			'Added because of Version 2 changes to remoting
+			Call setCustomErrors()
+
+			moChannel = RegisterRemotingChannel()
+
+
+			moTaskManager = New gfCore.gfTaskManager()
+
+			RaiseEvent ServerMessage("Enabling remoting.")
+
+			RemotingServices.Marshal(moTaskManager, "NORROFENEngine")
+
+			RaiseEvent ServerMessage("Starting server....")
+
+			moTaskManager.Start(Nothing)
+
+		Catch ex As Exception
+
+			Call ProcessError(ex)
+
+		End Try
+
+	End Sub
+
+	Public ReadOnly Property TaskManager() As gfCore.gfTaskManager
+		Get
+			TaskManager = moTaskManager
+		End Get
+	End Property
+
+	Public Sub RaiseError(ByVal sMessage As String)
+
+		RaiseEvent ServerMessage(sMessage)
+
+
+	End Sub
+
+	Private Sub ProcessError(ByVal ex As Exception)
+
+
+		RaiseEvent ServerMessage("ERROR: " & FormatError(ex))
+
+	End Sub
+
+
+	Private Function RegisterRemotingChannel()
+
+		Runtime.Remoting.RemotingConfiguration.ApplicationName = "NORROFENEngine"
+
+		Dim channel As Runtime.Remoting.Channels.Http.HttpChannel
+
+
+		'****************************************************************************
+		'Added because of Version 2 changes to remoting
+		Dim serverFormatter As New Runtime.Remoting.Channels.BinaryServerFormatterSinkProvider()
+
+		Dim clientFormatter As New Runtime.Remoting.Channels.BinaryClientFormatterSinkProvider()
+		serverFormatter.TypeFilterLevel = Runtime.Serialization.Formatters.TypeFilterLevel.Full
+
+		Dim properties As New Collections.Hashtable()
+		properties.Add("port", 59153)
+		properties.Add("name", "NORROFENEngine")
+		channel = New Runtime.Remoting.Channels.Http.HttpChannel(properties, clientFormatter, serverFormatter)
+		'End of changes
+
+		Call Runtime.Remoting.Channels.ChannelServices.RegisterChannel(channel)
+
+		Return channel
+
+	End Function
+
+	Private Function setCustomErrors()
+
+		'This is code needed to get .NET v1.1 remoting mechanism to display actual error messages on remoting errors.
+
+		Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(System.Runtime.Remoting.RemotingConfiguration))
+		Dim errtype As Type
+		Dim t As Type = asm.GetType("System.Runtime.Remoting.RemotingConfigHandler")
+
+		Dim errorMode As Reflection.FieldInfo
+		Dim errTypeoff As Reflection.FieldInfo
+
+		errtype = asm.GetType("System.Runtime.Remoting.CustomErrorsModes")
+		errorMode = t.GetField("_errorMode", System.Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+		errTypeoff = errtype.GetField("Off")
+		errorMode.SetValue(Nothing, errTypeoff.GetValue(Nothing))
+
+	End Function
+
+	Public Function Close()
+
+		Try
+
+			If Not moTaskManager Is Nothing Then
+
+				moTaskManager.StopServer()
+				moTaskManager.CloseServer()
+
+			End If
+
+			If Not moChannel Is Nothing Then
+
+				System.Runtime.Remoting.Channels.ChannelServices.UnregisterChannel(CType(moChannel, System.Runtime.Remoting.Channels.IChannel))
+
+			End If
+
+		Catch ex As Exception
+
+
+			Call ProcessError(ex)
+
+		End Try
+
+	End Function
+
+	Private Sub moTaskManager_ConsoleMessage(ByVal sMessage As String) Handles moTaskManager.ConsoleMessage
+
+		RaiseEvent ServerMessage(sMessage)
+
+	End Sub
+
+End Class
