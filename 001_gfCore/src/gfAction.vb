@@ -69,7 +69,7 @@ Public MustInherit Class gfAction
             End If
         Catch oException As Exception
             ' Error
-            Raise_Message(Utils_Errors.FormatError(oException), gfInterface.egfMessageCodes.Error)
+            Raise_Message(Utils_Errors.FormatError(oException), gfInterface.egfMessageCodes.Error_)
         End Try
 
 

@@ -156,7 +156,7 @@ Public Class gfEventHandler
   ''' </summary>
   Public Function Execute() As gfAction.eReturnCode
     Dim oAction As gfAction
-    Raise_Message("", egfMessageCodes.Info_RunTime)
+    Raise_Message("", egfMessageCodes.Clean_Workflow_message)
     Dim eReturn As gfAction.eReturnCode
     For Each oAction In malActionList
       eReturn = oAction.ProcessExecute()

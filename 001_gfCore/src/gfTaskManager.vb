@@ -32,7 +32,7 @@ Public Class gfTaskManager
 
     End Sub
 
-    Public Sub Start(Optional sServer As String = Nothing)
+    Public Sub Start(Optional sServer As String = Nothing) Implements igfServerInterface.Start
 
         If sServer Is Nothing Then
             msServerName = System.Net.Dns.GetHostName()
@@ -201,7 +201,7 @@ Public Class gfTaskManager
                     gfSharedResourceManager.CloseSharedResources()
 
                     bOK = True
-                    Me.Raise_Message("Server " & msServerName & " stopped.", egfMessageCodes.serverInformation)
+                    Me.Raise_Message("Server " & msServerName & " stopped.", egfMessageCodes.Server_stopped_message)
                 End If
 
             Else
@@ -223,16 +223,16 @@ Public Class gfTaskManager
 
         Dim bOK As Boolean = False
         If Not isServerRunnable() Then
-            muStatus = eServerStatus.notRegistered
+            muStatus = eServerStatus.Unregistered
             Me.Raise_Message("Server " & msServerName & " cannot start because: Server is not registered.", egfMessageCodes.Information)
         ElseIf muStatus = eServerStatus.running Then
             Me.Raise_Message("Server " & msServerName & " cannot start because: Server is already running", egfMessageCodes.Information)
         Else
             muStatus = eServerStatus.starting
-            Me.Raise_Message("Server " & msServerName & " starting tasks.", egfMessageCodes.serverIntermediate)
+            Me.Raise_Message("Server " & msServerName & " starting tasks.", egfMessageCodes.Information)
             If CreateTaskList() Then
                 bOK = StartTaskList()
-                Me.Raise_Message("Server " & msServerName & " tasks started OK.", egfMessageCodes.serverIntermediate)
+                Me.Raise_Message("Server " & msServerName & " tasks started OK.", egfMessageCodes.Server_started_message)
             End If
         End If
 
@@ -259,11 +259,11 @@ Public Class gfTaskManager
 
         eRegistration = gfInterface.Registration.getRegistrationState(sRegName, dDate)
 
-        Return (eRegistration = gfInterface.Registration.eRegistrationState.observing Or eRegistration = gfInterface.Registration.eRegistrationState.full)
+        Return (eRegistration = gfInterface.Registration.eRegistrationState.regDemo Or eRegistration = gfInterface.Registration.eRegistrationState.regRegistered)
 
     End Function
 
-    Public Function GetRegistrationNumber() As String
+    Public Function GetRegistrationNumber() As String Implements igfServerInterface.GetRegistrationNumber
 
         Return gfInterface.Registration.GetRegistrationCode(getRegistryName)
 
@@ -273,7 +273,7 @@ Public Class gfTaskManager
     Public Function RestartServer() As Boolean
 
         StopServer()
-        StartServer()
+        Return StartServer()
 
     End Function
 
@@ -429,11 +429,11 @@ Public Class gfTaskManager
 
     End Function
 
-    Public Function GetConfig() As String
+    Public Function GetConfig() As String Implements igfServerInterface.GetConfig
 
     End Function
 
-    Public Sub ClientDisconnecting()
+    Public Sub ClientDisconnecting() Implements igfServerInterface.ClientDisconnecting
 
     End Sub
 
@@ -489,7 +489,7 @@ Public Class gfTaskManager
             ElseIf oUser.IsUserValid(sUser, sHash) Then
                 Connect = muStatus
             Else
-                Connect = eServerStatus.UserValidationFailed
+                Connect = eServerStatus.Invalid_User
             End If
 
         Catch ex As Exception
@@ -563,8 +563,8 @@ Public Class gfTaskManager
 
     End Function
 
-    Public Sub CloseServer() Implements gfInterface.gfComInterface.IServer.CloseServer
-        Me.Raise_Message("Server " & msServerName & " shutting down.", egfMessageCodes.serverCloseServer)
+    Public Sub CloseServer()
+        Me.Raise_Message("Server " & msServerName & " shutting down.", egfMessageCodes.Server_disconnected_message)
     End Sub
 
     Public Function GetAutoStart() As Boolean Implements gfInterface.gfComInterface.IServer.GetAutoStart

@@ -167,7 +167,7 @@ Partial Public MustInherit Class gfTool
     ''' <remarks></remarks>
     Public Sub Raise_Error(ByVal sMessage As String)
         '    Runs the actions in any and all handlers that have handled this event
-        Raise_Message(sMessage, gfInterface.egfMessageCodes.action_completion_error)
+        Raise_Message(sMessage, gfInterface.egfMessageCodes.Error_)
         ' The message goes out before the handlers run. The error text is passed as the value so
         ' that multi-valued on_error handlers can match on it.
         Raise_Event(on_error, sMessage)

@@ -224,7 +224,7 @@ Public MustInherit Class gfTrigger
                         Threading.Thread.Sleep(iTasks)
                     ElseIf Not (meStatus = eTaskThreadStatus.working Or mbStopRequested) Then
                         meStatus = eTaskThreadStatus.working
-                        Raise_Message("Task Timer Started", gfInterface.egfMessageCodes.normal)
+                        Raise_Message("Task Timer Started", gfInterface.egfMessageCodes.Information)
                         OnTimer()                                               '   The thread to run the timer
                         ' The next run is measured from when OnTimer finished, not from when it
                         ' was due.
@@ -238,7 +238,7 @@ Public MustInherit Class gfTrigger
                     ' The flag is checked once per pass, after any job, so a running OnTimer
                     ' always completes before the loop exits.
                     If mbStopRequested Then
-                        Raise_Message("Task stopping - as requested", gfInterface.egfMessageCodes.minor)
+                        Raise_Message("Task stopping - as requested", gfInterface.egfMessageCodes.Information)
                         Exit Do
                     End If
                     If meStatus = eTaskThreadStatus.working Then            'complete any tasks
@@ -249,7 +249,7 @@ Public MustInherit Class gfTrigger
             Raise_Event(on_stop)
             Stopping()
         Catch ex As Exception
-            Raise_Message(Utils_Errors.FormatError(ex), gfInterface.egfMessageCodes.exception_error)
+            Raise_Message(Utils_Errors.FormatError(ex), gfInterface.egfMessageCodes.Error_)
         Finally
             ' Status is set to stopped on every exit path, including errors and interrupts.
             meStatus = eTaskThreadStatus.stopped

@@ -34,16 +34,16 @@ Public Class frmDocLog
                     oItem = Nothing
                 End If
                 Select Case oItem.MessageCode
-                    Case egfMessageCodes.gedWarning, egfMessageCodes.gedMessage
+                    Case egfMessageCodes.gfWarning
                         drawBrush = System.Drawing.Brushes.Orange
                         bSpecial = True
-                    Case egfMessageCodes.gedError, egfMessageCodes.gedSystemError, egfMessageCodes.gedUpdate
+                    Case egfMessageCodes.Error_
                         drawBrush = System.Drawing.Brushes.Red
                         bSpecial = True
-                    Case egfMessageCodes.gedDebug, egfMessageCodes.gedLoaded, egfMessageCodes.gedCommand
+                    Case egfMessageCodes.Debug
                         drawBrush = System.Drawing.Brushes.Gray
                         bSpecial = True
-                    Case egfMessageCodes.gedSuccess, egfMessageCodes.gedReportResult
+                    Case egfMessageCodes.action_completion
                         drawBrush = System.Drawing.Brushes.Green
                         bSpecial = True
                     Case Else

@@ -480,12 +480,12 @@ Public Class frmDocServer
 
             ' States other than connected, started, disconnected and stopped keep this default
             ' message type.
-            Dim eMsgType As egfMessageCodes = egfMessageCodes.gfPosMessage
+            Dim eMsgType As egfMessageCodes = egfMessageCodes.Information
             Select Case eState
                 Case server_states.connected, server_states.started
-                    eMsgType = egfMessageCodes.gfInformation
+                    eMsgType = egfMessageCodes.Information
                 Case server_states.disconnected, server_states.stopped
-                    eMsgType = egfMessageCodes.gfEndToEndWarning
+                    eMsgType = egfMessageCodes.gfWarning
             End Select
 
             'Log that the server state has changed

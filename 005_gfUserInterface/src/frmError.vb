@@ -112,13 +112,13 @@ Public Class frmError
             lblHelp.Text = ""
 
             Select Case oLogItem.MessageCode
-                Case egfMessageCodes.egfCriticalError
+                Case egfMessageCodes.CriticalError
                     lblHelp.Text = "This is an error, please report to Helpdesk@vendor.example"
                     picIcon.Image = imgIcons.Images.Item(icon_critical)
-                Case egfMessageCodes.egfWarning
+                Case egfMessageCodes.gfWarning
                     lblHelp.Text = "This message is a warning only."
                     picIcon.Image = imgIcons.Images.Item(icon_warning)
-                Case egfMessageCodes.egfFailure
+                Case egfMessageCodes.Failure
                     lblHelp.Text = "This message indicates that a NORROFEN task was unable to complete successfully."
                     picIcon.Image = imgIcons.Images.Item(icon_warning)
                 Case Else

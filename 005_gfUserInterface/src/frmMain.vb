@@ -72,8 +72,8 @@ Public Class frmMain
             Dim eSplashRes As Registration.eRegistrationState = DisplaySplash()
             ' Only these two states start the servers. Any other result leaves the form disabled,
             ' with only the window close box to exit.
-            If eSplashRes = Registration.eRegistrationState.Registered Or _
-               eSplashRes = Registration.eRegistrationState.Unregistered Then
+            If eSplashRes = Registration.eRegistrationState.regRegistered Or _
+               eSplashRes = Registration.eRegistrationState.regDemo Then
                 StartNORROFEN()
             End If
 
@@ -435,7 +435,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            uiMessenger.RaiseMessage(Utils_Errors.FormatError(ex), egfMessageCodes.gfError)
+            uiMessenger.RaiseMessage(Utils_Errors.FormatError(ex), egfMessageCodes.Error_)
         End Try
 
     End Sub
@@ -572,7 +572,7 @@ Public Class frmMain
             updateToolbarItemsFromMenu(Me.rbRebar)
 
         Catch ex As Exception
-            uiMessenger.RaiseMessage(gfInterface.Utils_Errors.FormatError(ex), egfMessageCodes.gfError)
+            uiMessenger.RaiseMessage(gfInterface.Utils_Errors.FormatError(ex), egfMessageCodes.Error_)
 
         Finally
             rbRebar.ResumeLayout(False)

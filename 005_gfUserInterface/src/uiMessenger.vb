@@ -27,7 +27,7 @@ Public Class uiMessenger
             sNewMessage = sMessage & vbCrLf
         End If
         sNewMessage = sNewMessage & Utils_Errors.FormatError(ex)
-        uiMessenger.RaiseMessage(oElementGUID, sNewMessage, egfMessageCodes.errFramework)
+        uiMessenger.RaiseMessage(oElementGUID, sNewMessage, egfMessageCodes.Error_)
     End Sub
     ''' <summary>
     ''' Changes Cursor to Wait

@@ -146,7 +146,7 @@ Public NotInheritable Class uiServer
                 mexConnectionErr = New Exception("Unable to connect to the server in a reasonable ammount of time.  Please check NORROFEN is running on this server.")
                 mbTimedOut = True
                 mbConnectionReturned = True
-                RaiseMessage("Timed-out connecting to " & Name, egfMessageCodes.Warning_)
+                RaiseMessage("Timed-out connecting to " & Name, egfMessageCodes.gfWarning)
             End If
             Return mbConnectionReturned
         End Get
@@ -206,12 +206,12 @@ Public NotInheritable Class uiServer
 
             If meLastKnowServerStatus = eServerStatus.Invalid_User Or meLastKnowServerStatus = eServerStatus.Disconnected Then
                 meConnectionStatus = eConnectionStatus.could_not_connect
-                RaiseMessage("Couldn't connect because " & GetEnumName(meLastKnowServerStatus).Replace("_", " "), egfMessageCodes.Warning_)
+                RaiseMessage("Couldn't connect because " & GetEnumName(meLastKnowServerStatus).Replace("_", " "), egfMessageCodes.gfWarning)
                 RaiseStateChanged(server_states.disconnected)
             Else
                 ' An unregistered engine still counts as connected; only the warning differs.
                 If meLastKnowServerStatus = eServerStatus.Unregistered Then
-                    RaiseMessage("is running an unregistered copy of NORROFEN Engine.  You will not be able to run tasks on it.", egfMessageCodes.Warning_)
+                    RaiseMessage("is running an unregistered copy of NORROFEN Engine.  You will not be able to run tasks on it.", egfMessageCodes.gfWarning)
                 End If
                 meConnectionStatus = eConnectionStatus.connected
                 RaiseMessage("Responded", egfMessageCodes.Information)
@@ -235,7 +235,7 @@ Public NotInheritable Class uiServer
             ' wording, is reported as an error instead of a warning.
             If ex.Message.IndexOf("The underlying connection was closed") > -1 Then
                 Dim sw As String = "The remote server is not running or cannot be contacted over the network."
-                RaiseMessage(sw & vbNewLine & FormatError(ex), egfMessageCodes.Warning_)
+                RaiseMessage(sw & vbNewLine & FormatError(ex), egfMessageCodes.gfWarning)
             Else
                 RaiseError(ex, "Couldn't connect to server")
             End If
@@ -293,7 +293,7 @@ Public NotInheritable Class uiServer
             ElseIf bHideError Then
                 ' The alert is raised only when bHideError is True. DoCommand passes False, so
                 ' disconnecting an unconnected server from the menu shows nothing.
-                RaiseMessage("Cannot disconnect because it is not connected.", egfMessageCodes.Alert)
+                RaiseMessage("Cannot disconnect because it is not connected.", egfMessageCodes.gfWarning)
             End If
             ' Cleared whether or not the remote disconnect ran. With the WithEvents field set to
             ' Nothing, server messages no longer reach Handle_gfMessageEvent.

@@ -54,7 +54,7 @@ Public Class uiServerConnectionManager
 
         If oForm.ShowDialog(ui.mainForm) = DialogResult.OK Then
             With oForm
-                ConnectServer(.Server, CType(Utils.getEnumFromName(.cboLoggingLevel.Text, egfMessageCodes.gfMSG_CODE_NONE), egfMessageCodes), Utils.getEnumFromName(.cboProtocol.Text.ToLower, gfComInterface.eConnectionProtocols.DotNetTCP), .Local, .txtUser.Text, .txtPassword.Text)
+                ConnectServer(.Server, CType(Utils.getEnumFromName(.cboLoggingLevel.Text, egfMessageCodes.Debug), egfMessageCodes), Utils.getEnumFromName(.cboProtocol.Text.ToLower, gfComInterface.eConnectionProtocols.tcp), .Local, .txtUser.Text, .txtPassword.Text)
             End With
         End If
     End Sub

@@ -2,7 +2,7 @@
 ''' Shared helpers that report errors to the user and to the Windows Event Log, using
 ''' error_log_entry as the event source.
 ''' </summary>
-Public Class Utils_Errors
+Public Module Utils_Errors
     ' raw error handling utils 
     ' needed to report a failures in any other ui code
 
@@ -11,7 +11,7 @@ Public Class Utils_Errors
     ''' <summary>
     ''' Any failure while logging is swallowed, so callers never get a second exception.
     ''' </summary>
-    Public Shared Sub WriteEventLog(ByRef ex As Exception)
+    Public Sub WriteEventLog(ByRef ex As Exception)
         ' helper wrapper to add gf or client error to log 
         ' used only in very extenuating circumstances
         Try
@@ -27,7 +27,7 @@ Public Class Utils_Errors
     ''' <summary>
     ''' The message box blocks until dismissed, and the log entry is written after it.
     ''' </summary>
-    Public Shared Sub MsgBoxWithEventLog(ByVal sMessage As String, ByVal sCaption As String, ByRef ex As Exception)
+    Public Sub MsgBoxWithEventLog(ByVal sMessage As String, ByVal sCaption As String, ByRef ex As Exception)
         Try
             MsgBox(sMessage, MsgBoxStyle.Exclamation, sCaption)
             System.Diagnostics.EventLog.WriteEntry(Utils_Errors.error_log_entry, sMessage & vbCrLf & FormatError(ex))
@@ -39,7 +39,7 @@ Public Class Utils_Errors
     ''' The name runs from the last "at " in the trace to its last "(", so "at A.B(Int32 x)"
     ''' gives "A.B". Inner exceptions are formatted recursively, and Nothing gives "NULL error".
     ''' </summary>
-    Public Shared Function FormatError(ByVal ex As Exception) As String
+    Public Function FormatError(ByVal ex As Exception) As String
         Dim sMessage As String
         Dim iPosition As Integer = -1
 
@@ -68,8 +68,8 @@ Public Class Utils_Errors
         End If
     End Function
 
-    Public Shared Function FormatError(ByVal ex As Xml.XmlException) As String
+    Public Function FormatError(ByVal ex As Xml.XmlException) As String
         Return ex.Message & " @ " & ex.LineNumber & "," & ex.LinePosition
     End Function
 
-End Class
+End Module
