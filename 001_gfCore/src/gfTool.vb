@@ -188,8 +188,9 @@ Partial Public MustInherit Class gfTool
             If oEventHandler.EventClassName = oEvent.Name Then
                 If oEventHandler.IsMultiValued Then
                     ' Multi-valued handlers match on the raised value, compared
-                    ' case-insensitively.
-                    If String.Compare(sValue, oEventHandler.Value, True) = 0 Then
+                    ' case-insensitively; one with no value (the designer's "<Any Value>")
+                    ' matches any.
+                    If oEventHandler.Value = "" OrElse String.Compare(sValue, oEventHandler.Value, True) = 0 Then
                         bFound = True
                     End If
                 Else

@@ -178,6 +178,8 @@ Public MustInherit Class gfTrigger
     ''' </summary>
     ''' <remarks></remarks>
     Public Function StartThread() As Object
+        ' The flag is cleared before the thread starts, so a stop requested at once is not lost.
+        mbStopRequested = False                                                 '   Initialise the stop flag
         moThread = New System.Threading.Thread(AddressOf ThreadMain)
         moThread.Name = msLabel
         ' ThreadMain raises this to BelowNormal as soon as it starts running.
@@ -202,7 +204,6 @@ Public MustInherit Class gfTrigger
                 ' Start runs before on_start is raised.
                 ExecuteMethodInfo.Invoke(Me, oArgs)                             '   Run Start method
                 Raise_Event(on_start)
-                mbStopRequested = False                                         '   Initialise the stop flag
                 Dim span As TimeSpan = TimeSpan.FromSeconds(2)                  '   Pause length
                 meStatus = eTaskThreadStatus.started
                 ' mdLastRun still holds the default Date until a job has completed, so the first
@@ -219,9 +220,12 @@ Public MustInherit Class gfTrigger
                         ' DateDiff truncates to whole seconds. For example, a run due in 90.7 s
                         ' gives 90 000 ms plus the RandomNumber(1000) offset.
                         iTasks = DateDiff(DateInterval.Second, Now(), mdNextRun) * 1000 + RandomNumber(1000)    '   Sleep until start
-                        ' RequestStop interrupts this sleep. The resulting exception goes to the
-                        ' Catch block, so on_stop and Stopping are not run on that path.
-                        Threading.Thread.Sleep(iTasks)
+                        ' RequestStop interrupts this sleep; the stop flag is then seen below, so
+                        ' on_stop and Stopping still run.
+                        Try
+                            Threading.Thread.Sleep(iTasks)
+                        Catch ex As Threading.ThreadInterruptedException
+                        End Try
                     ElseIf Not (meStatus = eTaskThreadStatus.working Or mbStopRequested) Then
                         meStatus = eTaskThreadStatus.working
                         Raise_Message("Task Timer Started", gfInterface.egfMessageCodes.Information)
@@ -263,9 +267,9 @@ Public MustInherit Class gfTrigger
     Public Sub RequestStop()
         '   In this class called by the scheduler
         mbStopRequested = True
-        ' Only a sleeping thread is woken. A thread inside OnTimer sees the flag after the job
-        ' returns.
-        If moThread.ThreadState = Threading.ThreadState.WaitSleepJoin Then moThread.Interrupt()
+        ' Only a sleeping thread is woken (a background thread's state also carries Background).
+        ' A thread inside OnTimer sees the flag after the job returns.
+        If (moThread.ThreadState And Threading.ThreadState.WaitSleepJoin) = Threading.ThreadState.WaitSleepJoin Then moThread.Interrupt()
     End Sub
 
 #Region " Methods to be used by the derived tasks "
