@@ -139,8 +139,21 @@ Namespace gfComInterface
             End Get
         End Property
 
+        ''' <summary>
+        ''' Adds another message's controls; a control posted again (checkboxes of one name) gets
+        ''' the values comma separated, as "mon,tue".
+        ''' </summary>
         Public Sub Add(ByVal oMessage As SettingsGroupMessage)
-            malMessages.AddRange(oMessage.malMessages)
+            For Each oControl As SettingsControlMessage In oMessage.malMessages
+                Dim bFound As Boolean = False
+                For Each oMine As SettingsControlMessage In malMessages
+                    If oMine.ControlId = oControl.ControlId Then
+                        oMine.Value &= "," & oControl.Value
+                        bFound = True
+                    End If
+                Next
+                If Not bFound Then malMessages.Add(oControl)
+            Next
         End Sub
     End Class
 

@@ -87,9 +87,9 @@ Public Class frmReplaceTool
     Private Function CreateTableStyle(ByRef dtLookup As DataTable) As DataGridTableStyle
         Dim tsMaps As DataGridTableStyle
         Dim colComboBox As DataGridComboBoxColumn
-        Dim colNewValue As DataGridTextColumn
-        Dim colhand1 As DataGridTextColumn
-        Dim colhand2 As DataGridTextColumn
+        Dim colNewValue As DataGridTextBoxColumn
+        Dim colhand1 As DataGridTextBoxColumn
+        Dim colhand2 As DataGridTextBoxColumn
 
         tsMaps = New DataGridTableStyle()
         ' Must equal the DataTable name "Mappings", or the grid ignores this style.
@@ -97,13 +97,13 @@ Public Class frmReplaceTool
 
         ' Styles are added in the same order as the DataTable columns, because AutoSize finds each
         ' style by column ordinal.
-        colhand2 = New DataGridTextColumn()
+        colhand2 = New DataGridTextBoxColumn()
         colhand2.MappingName = "OldEvent"
         colhand2.HeaderText = "Old Event"
         colhand2.Width = 100
         tsMaps.GridColumnStyles.Add(colhand2)
 
-        colhand1 = New DataGridTextColumn()
+        colhand1 = New DataGridTextBoxColumn()
         colhand1.MappingName = "OldEventValue"
         colhand1.HeaderText = "Value"
         colhand1.Width = 40
@@ -120,7 +120,7 @@ Public Class frmReplaceTool
         tsMaps.GridColumnStyles.Add(colComboBox)
 
 
-        colNewValue = New DataGridTextColumn()
+        colNewValue = New DataGridTextBoxColumn()
         colNewValue.MappingName = "NewHandlerValue"
         colNewValue.HeaderText = "Value"
         colNewValue.Width = 40
