@@ -55,12 +55,18 @@ Module Engine
     <STAThread()> _
     Public Sub Main()
 
+        ' A service host such as mono-service runs this program inside its own process.
+        mbStartAsService = (Application.ExecutablePath <> GetType(Engine).Assembly.Location)
         If Not mbStartAsService Then
             Dim handler As New CustomExceptionHandler()
             ' Must be attached before Application.Run to catch exceptions from the message loop.
             AddHandler Application.ThreadException, AddressOf handler.OnThreadException
             moApplicationContext = New NORROFENApplicationContext()
             Application.Run(moApplicationContext)
+            ' Removes the tray icon: left to its finalizer, it hangs Mono's exit in X11 calls.
+            moApplicationContext.Dispose()
+        Else
+            System.ServiceProcess.ServiceBase.Run(New NORROFENEngineService)
         End If
 
         moEngine = Nothing

@@ -41,6 +41,8 @@ Public Class NORROFENApplicationContext
 
 		Me.components = New System.ComponentModel.Container
 		Me.NORROFENNotifyIcon = New System.Windows.Forms.NotifyIcon(components)
+		' Mono's NotifyIcon(container) leaves it out of the container, so Dispose would miss it.
+		Me.components.Add(Me.NORROFENNotifyIcon)
 		Me.NORROFENNotifyIconContextMenu = New System.Windows.Forms.ContextMenu
 		Me.showContextMenuItem = New System.Windows.Forms.MenuItem
 		Me.exitContextMenuItem = New System.Windows.Forms.MenuItem
@@ -209,6 +211,8 @@ Public Class NORROFENApplicationContext
 
 		If Not AppMainForm Is Nothing Then
 			AppMainForm.Close()
+			' A window never shown closes without raising Closed; Mono would post the quit to it.
+			MainForm = Nothing
 		End If
 
 		'Calling this last fires the Application.ThreadExit event.

@@ -73,6 +73,7 @@ Public Class NORROFENEngine
 		Dim serverFormatter As New Runtime.Remoting.Channels.BinaryServerFormatterSinkProvider()
 
 		Dim clientFormatter As New Runtime.Remoting.Channels.BinaryClientFormatterSinkProvider()
+		clientFormatter.Next = New gfInterface.gfComInterface.ReplyClosingSinkProvider()
 		serverFormatter.TypeFilterLevel = Runtime.Serialization.Formatters.TypeFilterLevel.Full
 
 		Dim properties As New Collections.Hashtable()
@@ -91,17 +92,7 @@ Public Class NORROFENEngine
 
 		'This is code needed to get .NET v1.1 remoting mechanism to display actual error messages on remoting errors.
 
-		Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(System.Runtime.Remoting.RemotingConfiguration))
-		Dim errtype As Type
-		Dim t As Type = asm.GetType("System.Runtime.Remoting.RemotingConfigHandler")
-
-		Dim errorMode As Reflection.FieldInfo
-		Dim errTypeoff As Reflection.FieldInfo
-
-		errtype = asm.GetType("System.Runtime.Remoting.CustomErrorsModes")
-		errorMode = t.GetField("_errorMode", System.Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
-		errTypeoff = errtype.GetField("Off")
-		errorMode.SetValue(Nothing, errTypeoff.GetValue(Nothing))
+		RemotingConfiguration.CustomErrorsMode = CustomErrorsModes.Off
 
 	End Function
 

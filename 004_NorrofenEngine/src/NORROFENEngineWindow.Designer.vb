@@ -114,6 +114,7 @@ Partial Class NORROFENEngineWindow
 		Me.AutoScaleBaseSize = New System.Drawing.Size(6, 15)
 		Me.CancelButton = Me.cmdClose
 		Me.ClientSize = New System.Drawing.Size(816, 249)
+		Me.ContextMenu = Me.cmnuMain
 		Me.Controls.Add(Me.cmdCloseWindow)
 		Me.Controls.Add(Me.cmdClose)
 		Me.Controls.Add(Me.txtLog)

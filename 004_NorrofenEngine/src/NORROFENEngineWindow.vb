@@ -66,7 +66,7 @@ Public Class NORROFENEngineWindow
             Dim rootKey As Microsoft.Win32.RegistryKey
 
             rootKey = Registry.CurrentUser
-            regKey = rootKey.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
+            regKey = rootKey.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
             If bAutostart Then
                 ' The HKCU Run value starts this executable at logon for the current user only.
                 regKey.SetValue(EngineAutostartKey, Application.ExecutablePath)
@@ -87,7 +87,7 @@ Public Class NORROFENEngineWindow
         Dim rootKey As Microsoft.Win32.RegistryKey
 
         rootKey = Registry.CurrentUser
-        regKey = rootKey.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
+        regKey = rootKey.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
 
         ' Only the value's presence is checked, not whether it points to this executable.
         retValue = (Not (regKey.GetValue(EngineAutostartKey) Is Nothing))
