@@ -349,6 +349,7 @@ Imports gfThemes
         ' Handlers are attached before the item is shown. Selecting the new item raises
         ' ItemSelected when selection is allowed.
         SelectItem(item)
+        UpdateButtonsEnable()
         Return index
     End Function
     Public Function ContainsItem(ByVal id As String) As Boolean
@@ -593,9 +594,9 @@ Imports gfThemes
         Dim items As ToolBoxItem()
         items = Me.Items
         If _items.Count > 0 Then
-            ' Downward scrolling needs the last item's bottom to be below the down button's top
+            ' Downward scrolling needs the last item's bottom to be below the group panel's bottom
             ' edge.
-            Return items(_items.Count - 1).Bottom > btnScrollDown.Top And (GetLastVisibleItem() <= _items.Count - 1)
+            Return items(_items.Count - 1).Bottom > _GroupPanel.ClientRectangle.Height And (GetLastVisibleItem() <= _items.Count - 1)
         Else
             Return False
         End If

@@ -81,7 +81,7 @@ Public Class ToolBoxItem
             Return moDrawStatus.isSelected()
         End Get
         Set(ByVal Value As Boolean)
-            moDrawStatus.Selected( )
+            If Value <> moDrawStatus.isSelected() Then moDrawStatus.Selected()
             Invalidate()
         End Set
     End Property
@@ -212,4 +212,7 @@ Public Class ToolBoxItem
 End Class
 Public Interface iToolBoxItem
   ReadOnly Property Tooltip() As Object
+  ReadOnly Property Caption() As String
+  ReadOnly Property Group() As String
+  ReadOnly Property Image() As Image
 End Interface

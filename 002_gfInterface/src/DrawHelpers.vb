@@ -5,7 +5,7 @@ Imports System.Drawing.Drawing2D
 Imports System.Drawing.Imaging
 Imports gfInterface.Utils
 
-Friend Module DrawHelpers
+Public Module DrawHelpers
 
     ''' <summary>
     ''' Leaves RGB unchanged and scales alpha by transparency. 0.5 turns alpha 255 into about 127.
