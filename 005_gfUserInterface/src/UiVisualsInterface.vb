@@ -27,6 +27,7 @@ Public Enum eUiMenuCommand
 
     Revert_Tasks
     New_Task
+    Help
 End Enum
 
 Public Interface iSysInfo

@@ -151,7 +151,7 @@ Public Class frmAbout
             sRegistrationCode = Registration.GetRegistrationCode(Nothing)
             ' Copied to the clipboard so it can be pasted by hand if no mail program opens.
             Clipboard.SetDataObject("#" & sRegistrationCode & "#")
-            Process.Start("Mailto:registration@contoso.example?subject=NORROFEN " & ui.Version & " Registration Request&body=Registration Code: #" & sRegistrationCode & "#")
+            ShellOpen("Mailto:registration@contoso.example?subject=NORROFEN " & ui.Version & " Registration Request&body=Registration Code: #" & sRegistrationCode & "#")
 
         Catch ex As Exception
             ui.PresentError(ex, "", "")
@@ -165,7 +165,7 @@ Public Class frmAbout
             Dim sRegistrationCode As String
             sRegistrationCode = Registration.GetRegistrationCode(Nothing)
             Clipboard.SetDataObject("#" & sRegistrationCode & "#")
-            Process.Start("Mailto:support@contoso.example?subject=NORROFEN " & ui.Version & " Support Request&body=" & sRegistrationCode & vbCrLf & "Problem Description:")
+            ShellOpen("Mailto:support@contoso.example?subject=NORROFEN " & ui.Version & " Support Request&body=" & sRegistrationCode & vbCrLf & "Problem Description:")
 
         Catch ex As Exception
             ui.PresentError(ex, "", "")
@@ -234,7 +234,7 @@ Public Class frmAbout
         Try
 
             Dim sRegistrationCode As String = Registration.GetRegistrationCode(Nothing)
-            Process.Start("Mailto:helpdesk@contoso.example?subject=NORROFEN " & ui.Version & " Support Request&body=" & sRegistrationCode & vbCrLf & "Problem Description:")
+            ShellOpen("Mailto:helpdesk@contoso.example?subject=NORROFEN " & ui.Version & " Support Request&body=" & sRegistrationCode & vbCrLf & "Problem Description:")
 
         Catch ex As Exception
             ui.PresentError(ex, "", "")

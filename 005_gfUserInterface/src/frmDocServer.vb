@@ -552,7 +552,7 @@ Public Class frmDocServer
         ShowMenuOptions()
     End Sub
 
-    Private Sub moMessenger_gfServerStateChanged(ByVal oElementGUID As System.Guid, ByVal eNewState As gfInterface.server_states) Handles moMessenger.gfServerStateChanged
+    Private Sub moMessenger_gfServerStateChanged(ByVal oElementGUID As System.Guid, ByVal eNewState As server_states) Handles moMessenger.gfServerStateChanged
         Try
 
             StateChanged(oElementGUID, eNewState)

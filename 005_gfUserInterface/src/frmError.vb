@@ -215,8 +215,8 @@ Public Class frmError
 
             sFileName = ExtendedErrorHandler.DefaultReportFile
             ExtendedErrorHandler.GenerateErrorReport(mEx, sFileName)
-            ' Opens the report just written, passing its path to Notepad.
-            System.Diagnostics.Process.Start("Notepad.exe ", sFileName)
+            ' Opens the report just written with the desktop's text editor.
+            ShellOpen(sFileName)
 
             Me.Cursor = Cursors.Default
 

@@ -328,7 +328,7 @@ Public Class frmMain
                 IO.Path.GetFullPath(IO.Path.GetDirectoryName(Application.ExecutablePath)) & "\documentation\NorroFen3_UserGuide.pdf"
 
             If IO.File.Exists(sManualPath) Then
-                System.Diagnostics.Process.Start(sManualPath)
+                ShellOpen(sManualPath)
             Else
                 MsgBox("Cannot find the NORROFEN manual (" & sManualPath & ").  Please re-install the software.")
             End If
@@ -342,7 +342,7 @@ Public Class frmMain
     Private Sub mnuHelpSolutions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpSolutions.Click
         Try
 
-            System.Diagnostics.Process.Start("http://www.belvetia.com/Solutions.htm")
+            ShellOpen("http://www.belvetia.com/Solutions.htm")
 
         Catch e1 As Exception
             ui.PresentError(e1, "", "")
@@ -353,7 +353,7 @@ Public Class frmMain
     Private Sub mnuHelpSupport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpSupport.Click
         Try
 
-            System.Diagnostics.Process.Start("mailto:helpdesk@BelveTia.com")
+            ShellOpen("mailto:helpdesk@BelveTia.com")
 
         Catch e1 As Exception
             ui.PresentError(e1, "", "")
@@ -364,7 +364,7 @@ Public Class frmMain
     Private Sub mnuHelpWebsite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpWebsite.Click
         Try
 
-            System.Diagnostics.Process.Start("http://www.BelveTia.com")
+            ShellOpen("http://www.BelveTia.com")
 
         Catch e1 As Exception
             ui.PresentError(e1, "", "")
@@ -375,7 +375,7 @@ Public Class frmMain
     Private Sub mnuHelpEnhancements_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpEnhancements.Click
         Try
 
-            System.Diagnostics.Process.Start("http://www.belvetia.com/Enhancements.htm")
+            ShellOpen("http://www.belvetia.com/Enhancements.htm")
 
         Catch e1 As Exception
             ui.PresentError(e1, "", "")
@@ -408,7 +408,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            uiMessenger.RaiseError(ex, Nothing)
+            uiMessenger.RaiseError(ex)
         End Try
     End Sub
 
@@ -446,10 +446,10 @@ Public Class frmMain
 #Region " Menus and Toolbars - Actions "
 
     ''' <summary>
-    ''' Me.Close raises Closing, which runs CloseDown a second time.
+    ''' Me.Close raises Closing, which runs CloseDown.
     ''' </summary>
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExit.Click
-        If CloseDown() Then Me.Close()
+        Me.Close()
     End Sub
 
     Private Sub mnuTile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuTileH.Click

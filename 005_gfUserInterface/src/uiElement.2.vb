@@ -410,25 +410,25 @@ Public MustInherit Class uiElement
     Public Overridable Function CheckForChildren() As Boolean
     End Function
     Friend Function getDrawStatus(ByRef oSelected As uiElement, ByRef oHovered As uiElement) As gfThemes.DrawStatus
-        Dim eDrawStatus As gfThemes.DrawStatus.eDrawStatus = gfThemes.DrawStatus.eDrawStatus.eNormal
-        Dim eHighlight As gfThemes.DrawStatus.eHighlightStatus = gfThemes.DrawStatus.eHighlightStatus.eNormal
+        Dim eDrawStatus As gfThemes.DrawStatus.eDrawStatus = gfThemes.DrawStatus.eDrawStatus.normal
+        Dim eHighlight As gfThemes.DrawStatus.eHighlightStatus = gfThemes.DrawStatus.eHighlightStatus.normal
         If Not oHovered Is Nothing Then
             ' Hovering over a child also shows its parent task or server as hovered.
             If oHovered Is Me OrElse oHovered.ParentTask Is Me OrElse oHovered.ParentServer Is Me Then
-                eDrawStatus = gfThemes.DrawStatus.eDrawStatus.eHover
+                eDrawStatus = gfThemes.DrawStatus.eDrawStatus.highlighted
             End If
         End If
         If oSelected Is Me Then
             ' Being hovered and selected at the same time combine into one status instead of
             ' selection replacing hover.
-            If eDrawStatus = gfThemes.DrawStatus.eDrawStatus.eHover Then
-                eDrawStatus = gfThemes.DrawStatus.eDrawStatus.eHoverSelected
+            If eDrawStatus = gfThemes.DrawStatus.eDrawStatus.highlighted Then
+                eDrawStatus = gfThemes.DrawStatus.eDrawStatus.selected_highlighted
             Else
-                eDrawStatus = gfThemes.DrawStatus.eDrawStatus.eSelected
+                eDrawStatus = gfThemes.DrawStatus.eDrawStatus.selected
             End If
         End If
         If IsBlinked Then
-            eHighlight = gfThemes.DrawStatus.eHighlightStatus.eBlink
+            eHighlight = gfThemes.DrawStatus.eHighlightStatus.blinked
         End If
         Return New gfThemes.DrawStatus(eDrawStatus, eHighlight)
     End Function

@@ -598,6 +598,16 @@ Public NotInheritable Class uiAction
 		Return oParentEventHandler.ParentTask
 	End Function
 
+	Public Sub New(ByRef oParentEventHandler As uiEventHandler, ByRef oPlugIn As uiPlugInClass, ByVal sLabel As String, ByVal sComment As String)
+		MyBase.New(GetTask(oParentEventHandler), oParentEventHandler, oPlugIn, sLabel, sComment, "")
+		action_new_shared(oParentEventHandler, Nothing)
+	End Sub
+
+	Public Sub New(ByRef oParentEventHandler As uiEventHandler, ByRef oNode As System.Xml.XmlNode)
+		MyBase.New(GetTask(oParentEventHandler), oParentEventHandler, oNode)
+		action_new_shared(oParentEventHandler, oNode)
+	End Sub
+
 	Private Sub action_new_shared(ByRef oParentEventHandler As uiEventHandler, ByRef oNode As System.Xml.XmlNode)
 		Call InitParametersAndEvents(oNode)
 	End Sub

@@ -56,7 +56,7 @@ Public NotInheritable Class uiEventClass
                 Dim sParam As String
                 sParam = msValueHint.Substring(t + 1, x - t - 1)
                 Dim sValue As String
-                sValue = oParentObj.ValueHint(sParam)
+                sValue = oParentObj.GetParameterValue(sParam)
                 Return msValueHint.Substring(0, t) & sValue & msValueHint.Substring(x + 1)
             Else
 

@@ -43,6 +43,36 @@ Public NotInheritable Class uiEventHandler
         End If
     End Sub
 
+    ''' <summary>
+    ''' A handler read from its on_event element, with the actions inside it.
+    ''' </summary>
+    Public Sub New(ByRef oNode As Xml.XmlNode, ByRef oParentTool As uiTool, ByRef oUiPlugIn As uiPlugInClass)
+        MyBase.New(oParentTool.ParentTask, getAttribute(oNode, "name"), getAttribute(oNode, "label"), getAttribute(oNode, "comment"), getAttribute(oNode, "guid"))
+        eh_shared_new(getAttribute(oNode, "value"), GetEvent(oUiPlugIn, Name), oParentTool)
+        Dim oActionNode As Xml.XmlNode
+        For Each oActionNode In oNode.SelectNodes("action")
+            malActions.Add(NewAction(oActionNode))
+        Next
+    End Sub
+
+    Public Sub New(ByRef oParentTool As uiTool, ByRef oEventClass As uiEventClass, ByVal sValue As String, ByRef oNewActionPlugIn As uiPlugInClass)
+        MyBase.New(oParentTool.ParentTask, oEventClass.Name, "", "", "")
+        eh_shared_new(sValue, oEventClass, oParentTool)
+        malActions.Add(NewAction(oNewActionPlugIn))
+    End Sub
+
+    Public Sub New(ByRef oParentTool As uiTool, ByRef oEventClass As uiEventClass, ByVal sValue As String, ByRef oFragment As Xml.XmlNode)
+        MyBase.New(oParentTool.ParentTask, oEventClass.Name, "", "", "")
+        eh_shared_new(sValue, oEventClass, oParentTool)
+        malActions.Add(NewAction(oFragment))
+    End Sub
+
+    Public Sub New(ByRef oParentTool As uiTool, ByRef oEventClass As uiEventClass, ByVal sValue As String, ByRef oExistingActions As ArrayList)
+        MyBase.New(oParentTool.ParentTask, oEventClass.Name, "", "", "")
+        eh_shared_new(sValue, oEventClass, oParentTool)
+        malActions.AddRange(oExistingActions)
+    End Sub
+
     Private Shared Function GetEvent(ByRef oUiPlugIn As uiPlugInClass, ByVal sName As String) As uiEventClass
         If oUiPlugIn Is Nothing Then Return Nothing
         Return oUiPlugIn.GetEvent(sName)

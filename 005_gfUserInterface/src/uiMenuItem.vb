@@ -18,6 +18,22 @@ Public Class uiMenuItem
 #Region "Public Methods"
 
     ''' <summary>
+    ''' The caption comes from the command, the plug-in or the source (see GetCaption); a click
+    ''' runs the command on the menu's selected element.
+    ''' </summary>
+    Public Sub New(ByVal oContextMenu As uiContextMenu, ByRef oEventClass As uiEventClass, ByVal oEventHandler As uiEventHandler, ByVal eMenuCommand As eUiMenuCommand, ByVal eSource As eCommandSource, ByVal bTopLevel As Boolean, Optional ByVal oPlugIn As uiPlugInClass = Nothing, Optional ByVal sDescription As String = "")
+        MyBase.New(GetCaption(eMenuCommand, oPlugIn, eSource))
+        moContextMenu = oContextMenu
+        moEventClass = oEventClass
+        moEventHandler = oEventHandler
+        meMode = eMenuCommand
+        meCommandSource = eSource
+        mbTopLevel = bTopLevel
+        moPlugIn = oPlugIn
+        AddHandler Click, AddressOf oContextMenu.On_Click
+    End Sub
+
+    ''' <summary>
     ''' A plugin's name wins when one is given. Without a plugin, clipboard and file get fixed
     ''' captions whose &amp; marks the access key, and any other source uses the tidied command
     ''' name.

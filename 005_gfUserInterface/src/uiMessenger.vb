@@ -56,6 +56,22 @@ Public Class uiMessenger
     Public Shared Sub RaiseMessage(ByVal sMessage As String, ByVal eCode As egfMessageCodes)
         RaiseMessage(Guid.Empty, sMessage, eCode)
     End Sub
+    ''' <summary>
+    ''' The shared raisers are called from worker, timer and remoting threads; each event is raised
+    ''' on the GUI thread.
+    ''' </summary>
+    Public Shared Sub RaiseMessage(ByVal oElementGUID As Guid, ByVal sMessage As String, ByVal eCode As egfMessageCodes)
+        CallDeligateOnGUIThread(New delgtRaiseMessage(AddressOf goMessageRaiser.RaiseMessage_async), New Object() {oElementGUID, sMessage, eCode})
+    End Sub
+    Public Shared Sub RaiseStateChanged(ByVal oElementGUID As Guid, ByVal eNewState As server_states)
+        CallDeligateOnGUIThread(New delgtRaiseStateChanged(AddressOf goMessageRaiser.RaiseStateChanged_async), New Object() {oElementGUID, eNewState})
+    End Sub
+    Public Shared Sub RaiseStatusMessage(ByVal oElementGUID As Guid, ByVal sMessage As String)
+        CallDeligateOnGUIThread(New delgtRaiseStatusMessage(AddressOf goMessageRaiser.RaiseStatusMessage_async), New Object() {oElementGUID, sMessage})
+    End Sub
+    Public Shared Sub RepaintElement(ByVal oElementGUID As Guid)
+        CallDeligateOnGUIThread(New delgtRepaintElement(AddressOf goMessageRaiser.RepaintElement_async), New Object() {oElementGUID})
+    End Sub
 
     ''' <summary>
     ''' These raise their events on the calling thread, so handlers that touch controls must already

@@ -29,6 +29,12 @@ Public NotInheritable Class uiParameterHandler
         moParentTool = oParentTool
 
     End Sub
+    ''' <summary>
+    ''' A value read from the tool's param element.
+    ''' </summary>
+    Public Sub New(ByRef oNode As XmlNode, ByRef oUiPlugIn As uiPlugInClass, ByVal oParentTool As uiTool)
+        Me.New(oUiPlugIn.GetParameter(Utils.getAttribute(oNode, "name")), oNode.InnerText, Utils.getAttribute(oNode, "comment"), Utils.getAttribute(oNode, "label"), oUiPlugIn, oParentTool, False)
+    End Sub
     Public ReadOnly Property Name() As String
         Get
             Return moParameterClass.Name

@@ -25,7 +25,7 @@ Public Class uiPlugInClass
     Private mbAction As Boolean
 
 
-    Private moGroupPane As Toolbox.frmDocToolboxPane
+    Private moGroupPane As frmDocToolboxPane
 #End Region
 
 #Region "New & Load Functions   **************************************************************"
@@ -111,11 +111,11 @@ Public Class uiPlugInClass
 
     End Sub
 
-    Public Property ToolBoxPane() As Toolbox.frmDocToolboxPane Implements Toolbox.iToolBoxItem.ToolBoxPane
+    Public Property ToolBoxPane() As frmDocToolboxPane
         Get
             Return moGroupPane
         End Get
-        Set(ByVal Value As Toolbox.frmDocToolboxPane)
+        Set(ByVal Value As frmDocToolboxPane)
             moGroupPane = Value
         End Set
 
@@ -477,7 +477,7 @@ Partial Public NotInheritable Class uiPlugInManager
 
                     mhtPlugins.Add(oPlugin.Name, oPlugin)
 
-                    Dim oPane As Toolbox.frmDocToolboxPane = GetGroupPane(oPlugin.Group)
+                    Dim oPane As frmDocToolboxPane = GetGroupPane(oPlugin.Group)
                     oPlugin.ToolBoxPane = oPane
                     Dim args() As Object = {oPlugin}
 
@@ -499,12 +499,23 @@ Partial Public NotInheritable Class uiPlugInManager
         Catch ex As Exception
 
             ' On error the error is reported and the function returns Nothing.
-            uiMessenger.RaiseError(ex, Nothing)
+            uiMessenger.RaiseError(ex)
 
         End Try
 
     End Function
 
+
+    ''' <summary>
+    ''' One toolbox pane per plug-in group, made on the toolbox's GUI thread the first time the
+    ''' group is met.
+    ''' </summary>
+    Private Function GetGroupPane(ByVal sGroup As String) As frmDocToolboxPane
+        If Not mhtGroups.Contains(sGroup) Then
+            mhtGroups.Add(sGroup, moToolBoxForm.Invoke(New delgtAddPane(AddressOf moToolBoxForm.AddPane), New Object() {sGroup}))
+        End If
+        Return mhtGroups(sGroup)
+    End Function
 
     ''' <summary>
     ''' Each call must be matched by one FinishedAddingPlugins so that layout resumes.

@@ -42,6 +42,41 @@ Public NotInheritable Class uiServer
     Private moParentServerManager As uiServerConnectionManager
 #End Region
 #Region " Constructors "
+    ''' <summary>
+    ''' A new connection, from the New Connection dialog.
+    ''' </summary>
+    Public Sub New(ByRef oManager As uiServerConnectionManager, ByVal sName As String, ByVal eLoggingLevel As egfMessageCodes, ByRef dckPanel As DockPanel, ByVal eConnectionProtocol As eConnectionProtocols, ByVal bLocalServer As Boolean, ByVal sUser As String, ByVal sPassword As String)
+        MyBase.New(sName, "", "", "", oManager)
+        server_shared_new(oManager, dckPanel, eLoggingLevel, eConnectionProtocol, bLocalServer)
+        setConnectionDetails(sUser, sPassword)
+        mfrmServerForm.ShowForm()
+    End Sub
+
+    ''' <summary>
+    ''' A server of the config file, read back from what SaveConfig writes.
+    ''' </summary>
+    Public Sub New(ByRef oManager As uiServerConnectionManager, ByRef dckPanel As DockPanel, ByRef oServerConfig As XmlNode)
+        MyBase.New(getAttribute(oServerConfig, "name"), "", "", "", oManager)
+        server_shared_new(oManager, dckPanel, getEnumFromName(getAttribute(oServerConfig, "logging_level"), egfMessageCodes.Debug), eConnectionProtocols.http, safeCBoolean(getAttribute(oServerConfig, "local"), False))
+        msUser = getAttribute(oServerConfig, "user")
+        msHash = getAttribute(oServerConfig, "hash")
+        msSalt = getAttribute(oServerConfig, "salt")
+        mfrmServerForm.ShowForm()
+        mfrmServerForm.LoadConfig(oServerConfig)
+    End Sub
+
+    Private Sub server_shared_new(ByRef oManager As uiServerConnectionManager, ByRef dckPanel As DockPanel, ByVal eLoggingLevel As egfMessageCodes, ByVal eConnectionProtocol As eConnectionProtocols, ByVal bLocalServer As Boolean)
+        moParentServerManager = oManager
+        mdckPanel = dckPanel
+        meLoggingLevel = eLoggingLevel
+        meConnectionProtocol = eConnectionProtocol
+        mbLocalServer = bLocalServer
+        malTasks = New ArrayList
+        malBlinkElements = New ArrayList
+        moServerPlugins = New uiServerPlugins(Me)
+        mfrmServerForm = New frmDocServer(Me, dckPanel)
+    End Sub
+
     Public Function getSize() As Drawing.SizeF
         Return mrectServer.Size
     End Function
@@ -177,6 +212,8 @@ Public NotInheritable Class uiServer
             mbTimedOut = False
 
             meConnectionStatus = eConnectionStatus.connecting
+            ' The connection monitor gives up after ten 2-second polls.
+            mdConnectionTimesOut = Now.AddSeconds(20)
 
             ' A new engine object replaces the old one on every Connect. Because the field is
             ' WithEvents, its Disconnected event is rewired to moRemoteServer_Disconnected.

@@ -20,6 +20,16 @@ Public NotInheritable Class uiTrigger
     Private meTriggerType As trigger_type
 
 #Region " Initialisation "
+    Public Sub New(ByRef oTask As uiTask, ByRef oPlugIn As uiPlugInClass)
+        MyBase.New(oTask, Nothing, oPlugIn, "", "", "")
+        trigger_shared_new(Nothing, oTask)
+    End Sub
+
+    Public Sub New(ByRef oTask As uiTask, ByRef oNode As XmlNode)
+        MyBase.New(oTask, Nothing, oNode)
+        trigger_shared_new(oNode, oTask)
+    End Sub
+
     Private Sub trigger_shared_new(ByRef oNode As XmlNode, ByRef oTask As uiTask)
 
         'Constructor
@@ -51,6 +61,7 @@ Public NotInheritable Class uiTrigger
         'Generate Menu
         oMainMenuItem = CType(oMenu.AddMenuItem("Trigger", Not (oMenu.IsDroppedTrigger = False AndAlso oMenu.IsBeingDropped = True)), MenuItem)
         oMenu.AddMenuItem(oMainMenuItem, eUiMenuCommand.Help, Not (oMenu.IsDroppedTrigger = False AndAlso oMenu.IsBeingDropped = True))
+        oMenu.AddMenuItem(oMainMenuItem, eUiMenuCommand.Replace, Not oMenu.IsBeingDropped Or oMenu.IsDroppedTrigger)
 
         ' Remove just needs no drop in progress. Cut, Copy, Save and Properties also require
         ' the tool to be editable.

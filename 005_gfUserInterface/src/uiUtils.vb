@@ -81,6 +81,19 @@ Public Shared Function IsVisualStylesEnabled() As Boolean
 End Function
 
     ''' <summary>
+    ''' Opens a URL, a mailto: or a document with the desktop's handler. Mono's shell execute on
+    ''' Linux reaches none, so there the target is handed to xdg-open (a file's path with the
+    ''' backslashes that MONO_IOMAP maps turned into slashes).
+    ''' </summary>
+    Public Shared Function ShellOpen(ByVal sTarget As String) As Process
+        If OSVersion.Platform = PlatformID.Unix Then
+            If IO.File.Exists(sTarget) Then sTarget = sTarget.Replace("\"c, "/"c)
+            Return Process.Start("xdg-open", """" & sTarget.Replace("""", "\""") & """")
+        End If
+        Return Process.Start(sTarget)
+    End Function
+
+    ''' <summary>
     ''' Sends an email using outlook / default mail client.
     ''' </summary>
     ''' <param name="sToAddress">The address being emailed to.</param>

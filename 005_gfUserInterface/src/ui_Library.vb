@@ -238,7 +238,7 @@ Public Class sysinfoNet
         End Get
     End Property
 
-    Public Sub Report(ByRef sbReport As System.Text.StringBuilder) Implements gfInterface.iSysInfo.Report
+    Public Sub Report(ByRef sbReport As System.Text.StringBuilder) Implements iSysInfo.Report
         Try
             With Me
                 sbReport.Append("System.Net information" & vbCrLf)
@@ -252,6 +252,31 @@ Public Class sysinfoNet
     End Sub
 End Class
 
+''' <summary>
+''' A few WMI classes, property by property; where WMI is not served (as under Mono) the section
+''' says so for each class.
+''' </summary>
+Public Class sysInfoWMI
+    Implements iSysInfo
+
+    Public Sub Report(ByRef sbReport As System.Text.StringBuilder) Implements iSysInfo.Report
+        sbReport.Append("WMI information" & vbCrLf)
+        sbReport.Append("---------------------------------------" & vbCrLf)
+        For Each sClass As String In New String() {"Win32_OperatingSystem", "Win32_ComputerSystem", "Win32_Processor"}
+            Try
+                Dim oSearcher As New System.Management.ManagementObjectSearcher("SELECT * FROM " & sClass)
+                For Each oObject As System.Management.ManagementBaseObject In oSearcher.Get()
+                    For Each oProperty As System.Management.PropertyData In oObject.Properties
+                        If Not oProperty.IsArray Then sbReport.Append(sClass & "." & oProperty.Name & " = " & CStr(oProperty.Value) & vbCrLf)
+                    Next
+                Next
+            Catch ex As Exception
+                sbReport.Append(sClass & ": could not retrieve information (" & ex.Message & ")" & vbCrLf)
+            End Try
+        Next
+        sbReport.Append(vbCrLf)
+    End Sub
+End Class
 
 ''' <summary>
 ''' Off-screen buffer: draw through g, then copy areas to the screen with Render.

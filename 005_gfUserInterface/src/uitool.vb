@@ -491,7 +491,7 @@ Public MustInherit Class uiTool
 
             If oEventClass.AllowMultiple Then
                 Dim sMsg As String = "Please enter the "
-                Dim sCaption As String = oEventClass.GetCaption(Me)
+                Dim sCaption As String = oEventClass.ValueHint(Me)
                 If sCaption.Length > 0 Then sMsg += sCaption Else sMsg += "value"
                 sMsg += " used to select this event handler."
 
