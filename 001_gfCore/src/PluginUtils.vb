@@ -11,15 +11,13 @@ Public Class PluginUtils
   ''' <summary>
   ''' Fills each array with the public classes of the folder's assemblies that meet its criterion
   ''' against its type: derive from it (BaseClass), implement it (Interface) or carry it as an
-  ''' attribute (CustomAttribute). An array with no match is empty. sFolder names the folder
-  ''' under the program's folder when the trust is not full.
+  ''' attribute (CustomAttribute). An array with no match is empty.
   ''' </summary>
   Public Shared Sub LoadPluginTypes(ByVal eTrust As PluginTrustLevel, ByVal eCriteria1 As PluginCriteria, ByVal oType1 As Type, ByRef aTypes1() As Type, ByVal eCriteria2 As PluginCriteria, ByVal oType2 As Type, ByRef aTypes2() As Type, ByVal sFolder As String)
     Dim alTypes1 As New ArrayList
     Dim alTypes2 As New ArrayList
     Dim sPath As String = FullTrustPath
 
-    If eTrust <> PluginTrustLevel.Full Then sPath = IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), sFolder)
     If IO.Directory.Exists(sPath) Then
       For Each sFile As String In IO.Directory.GetFiles(sPath, "*.dll")
         For Each oType As Type In Reflection.Assembly.LoadFrom(sFile).GetExportedTypes()

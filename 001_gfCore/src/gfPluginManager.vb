@@ -73,8 +73,9 @@ Public Class gfPluginManager
 
   Private ReadOnly Property PlugIns_Directory() As String
     Get
-      ' An absolute path without a trailing separator.
-      Return IO.Path.GetFullPath(IO.Path.GetDirectoryName(Application.ExecutablePath)) & "\plugins"
+      ' An absolute path without a trailing separator, beside the program's assembly (under a
+      ' service host such as mono-service the executable is the host's).
+      Return IO.Path.GetFullPath(IO.Path.GetDirectoryName(Reflection.Assembly.GetEntryAssembly().Location)) & "\plugins"
     End Get
   End Property
 

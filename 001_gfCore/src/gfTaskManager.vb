@@ -519,7 +519,8 @@ Public Class gfTaskManager
     Private ReadOnly Property WorkloadFilename() As String
 
         Get
-            Return Path.GetFullPath(Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath)) & "\" & msServerName & "-workload.xml"
+            ' Beside the program's assembly, also under a service host.
+            Return Path.GetFullPath(Path.GetDirectoryName(Reflection.Assembly.GetEntryAssembly().Location)) & "\" & msServerName & "-workload.xml"
         End Get
 
     End Property
