@@ -41,6 +41,10 @@ Public Class frmConfig
         ' The bold font is built from the new drawFont, so this must follow it.
         ui.drawFontBold = New System.Drawing.Font(ui.drawFont, FontStyle.Bold)
         ui.setTheme(Me.cboTheme.Text)
+        ' Open server documents are laid out again with the new sizes.
+        For Each oDocument As WeifenLuo.WinFormsUI.DockContent In moParent.dckPanel.Documents
+            If TypeOf oDocument Is frmDocServer Then DirectCast(oDocument, frmDocServer).RedrawWorkflows(True)
+        Next
     End Sub
 
     Private Sub LoadSettings()

@@ -178,6 +178,7 @@ Public Class ui
 			display_log_window = CBool(oRegKey.GetValue("display_log_window", True))
 			draw_eventhandlers = CBool(oRegKey.GetValue("draw_eventhandlers", False))
 			display_toolbox = CBool(oRegKey.GetValue("display_toolbox", True))
+			setTheme(CStr(oRegKey.GetValue("Theme", "blue monday")))
 		Catch ex As Exception
 		Finally
 			If oRegKey IsNot Nothing Then
@@ -208,6 +209,8 @@ Public Class ui
 			oRegKey.SetValue("FontSize", drawFont.Size)
 			oRegKey.SetValue("TriggerTextColor", trigger_text_color.Name)
 			oRegKey.SetValue("arrange_servers_across", arrange_servers_across)
+			' "theme_ruby_tuesday" is stored as "ruby tuesday", the name setTheme takes.
+			oRegKey.SetValue("Theme", CurrentTheme.GetType.Name.Substring(6).Replace("_", " "))
 		Catch ex As Exception
 		Finally
 			If oRegKey IsNot Nothing Then

@@ -39,6 +39,7 @@ Partial Class ToolboxPane
         Me.ToolTip.AutoPopDelay = 5000
         Me.ToolTip.InitialDelay = 1500
         Me.ToolTip.ReshowDelay = 1000
+        Me.ToolTip.ShowAlways = True
         '
         '_GroupPanel
         '
