@@ -20,9 +20,10 @@ Public Class ClientSettingsHandler
     Private malTools As New ArrayList
     ' Each group of the page as {tool, tool id, group id}, in page order.
     Private malGroups As New ArrayList
-    ' HandlerGroup -> tool. For client groups the tool id is a parameter index of the tool, so
-    ' two tools with a client group at the same index would share a key.
-    Private mhtGroupTools As New Hashtable
+    ' HandlerGroup -> tool, in any case (the plug-in names "client-when", its handler writes
+    ' "client-WHEN"). For client groups the tool id is a parameter index of the tool, so two
+    ' tools with a client group at the same index would share a key.
+    Private mhtGroupTools As New Hashtable(StringComparer.OrdinalIgnoreCase)
     ' Tool -> its settings buffer, as its default group last saw it.
     Private mhtBuffers As New Hashtable
     Private mbValid As Boolean = True
@@ -85,12 +86,18 @@ Public Class ClientSettingsHandler
     End Sub
 
     ''' <summary>
-    ''' Writes every group into one form and shows it. A group with a message in htMessages is
+    ''' Writes every group into one form and shows it. A group with a message in htPosted is
     ''' handled with it (and counts for the page's validity); the others are written afresh from
     ''' their buffers.
     ''' </summary>
-    Private Sub WritePage(ByVal htMessages As Hashtable)
+    Private Sub WritePage(ByVal htPosted As Hashtable)
         Dim oLastTool As uiTool = Nothing
+        Dim htMessages As New Hashtable(StringComparer.OrdinalIgnoreCase)
+        If Not htPosted Is Nothing Then
+            For Each oEntry As DictionaryEntry In htPosted
+                htMessages(oEntry.Key) = oEntry.Value
+            Next
+        End If
         mbValid = True
         moPage.Length = 0
         moPage.Append("<html><body><form action=""submit"" method=""post"">")
@@ -102,10 +109,7 @@ Public Class ClientSettingsHandler
                 moPage.Append("<h4>").Append(System.Net.WebUtility.HtmlEncode(oTool.TypeName & " " & oTool.Label)).Append("</h4>")
                 oLastTool = oTool
             End If
-            Dim oMessage As SettingsGroupMessage = Nothing
-            If Not htMessages Is Nothing Then
-                oMessage = CType(htMessages(New SettingsGroupMessage(sToolId, sGroupId, "", Nothing, "").HandlerGroup), SettingsGroupMessage)
-            End If
+            Dim oMessage As SettingsGroupMessage = CType(htMessages(New SettingsGroupMessage(sToolId, sGroupId, "", Nothing, "").HandlerGroup), SettingsGroupMessage)
             If oMessage Is Nothing Then
                 oTool.WriteGroupHandler(sToolId, sGroupId, Me)
             Else

@@ -13,6 +13,8 @@ Public Class DataGridComboBoxColumn
 
     Public Sub New(ByVal dtLookup As DataTable, ByVal sDisplayMember As String, ByVal sValueMember As String)
         moComboBox.DropDownStyle = ComboBoxStyle.DropDownList
+        ' Its own, so that the list is filled from the table before the list is on a form.
+        moComboBox.BindingContext = New BindingContext
         moComboBox.DisplayMember = sDisplayMember
         moComboBox.ValueMember = sValueMember
         moComboBox.DataSource = dtLookup
@@ -36,8 +38,8 @@ Public Class DataGridComboBoxColumn
         moComboBox.Focus()
     End Sub
 
-    Private Sub moComboBox_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles moComboBox.SelectionChangeCommitted
-        SetColumnValueAtRow(moSource, miRow, moComboBox.SelectedValue)
+    Private Sub moComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles moComboBox.SelectedIndexChanged
+        If moComboBox.Visible AndAlso Not moSource Is Nothing Then SetColumnValueAtRow(moSource, miRow, moComboBox.SelectedValue)
     End Sub
 
     Protected Overrides Function Commit(ByVal dataSource As CurrencyManager, ByVal rowNum As Integer) As Boolean

@@ -36,8 +36,9 @@ Public Class PropertyUtils
             AddHandler cmdComment.Click, oCommentClick
             panParams.Controls.AddRange(New Control() {lbl, txt, cmdComment})
 
-            ' The value list offers the values of the tools upstream of one tool.
-            If Not bIsTask Then
+            ' The value list offers the values of the tools upstream of one tool; on a settings
+            ' page it goes into a field of the default group.
+            If Not bIsTask AndAlso (oClientSettings Is Nothing OrElse ("" & oParam.SettingsHandlerGroup) = "") Then
                 Dim cmdValue As New Button
                 cmdValue.Name = "cmdAddValue" & i
                 cmdValue.Text = "Insert Value..."
@@ -64,6 +65,9 @@ Public Class PropertyUtils
             panParams.SetBounds(oBrowser.Left, lblParameters.Bottom, oBrowser.Width, Math.Min(alParameters.Count, 3) * RowHeight + 8)
             oBrowser.SetBounds(oBrowser.Left, panParams.Bottom + 4, oBrowser.Width, iBottom - panParams.Bottom - 4)
             oClientSettings.DrawPage()
+            ' Behind the value list, which opens over them.
+            panParams.SendToBack()
+            oBrowser.SendToBack()
         End If
         panParams.Visible = alParameters.Count > 0
     End Sub

@@ -91,6 +91,7 @@ Public Class frmToolProperties
                 ' A more common uiTool property
                 Dim oTool As uiTool = moSelectedElement
                 Dim iCriteriaCode As Integer
+                masAllowedValues = Nothing
                 oTool.GetAllowedValues(masAllowedValues, Nothing, moSelectedElement, iCriteriaCode)
                 Dim poValue As uiValueHandler
 
@@ -238,6 +239,7 @@ Public Class frmToolProperties
                 oTask.Enabled = chkStatus.Checked
                 oTask = Nothing
             End If
+            moSelectedElement.MarkAsDirty()
 
 
             ' Validate and save the parameters of elements that have settings
