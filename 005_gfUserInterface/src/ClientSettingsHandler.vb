@@ -13,7 +13,6 @@ Public Class ClientSettingsHandler
 
     Private WithEvents moIEEvents As IEEvents2
     Private moBrowser As AxSHDocVw.AxWebBrowser
-    Private moForm As frmToolProperties
     Private malParameters As ArrayList
 
     Private moPage As New System.Text.StringBuilder
@@ -31,7 +30,6 @@ Public Class ClientSettingsHandler
 
     Public Sub New(ByRef oBrowser As AxSHDocVw.AxWebBrowser, ByRef oForm As frmToolProperties, ByRef alParameters As ArrayList)
         moBrowser = oBrowser
-        moForm = oForm
         malParameters = alParameters
         moIEEvents = New IEEvents2(oBrowser)
         moIEEvents.fm = oForm
@@ -175,7 +173,7 @@ Public Class ClientSettingsHandler
         SubmitPage()
         Dim oBuffer() As Object = CType(mhtBuffers(oParam.Parent), Object())
         mbSettingText = True
-        txt.Text = safeCString(oBuffer(oParam.BufferIndex))
+        txt.Text = "" & oBuffer(oParam.BufferIndex)
         mbSettingText = False
         txt.SelectionStart = txt.Text.Length
     End Sub
@@ -225,9 +223,9 @@ Public Class ClientSettingsHandler
             sh.writeCellEnd()
             sh.writeCellStart()
             If oParam.DropDown Is Nothing Then
-                sh.writeTextbox(oParam.Name, safeCString(oValue), IIf(oParam.Width > 0, oParam.Width, 40), oParam.Rows)
+                sh.writeTextbox(oParam.Name, "" & oValue, IIf(oParam.Width > 0, oParam.Width, 40), oParam.Rows)
             Else
-                sh.WriteComboStart(oParam.Name, False, oParam.DropDown, safeCString(oValue))
+                sh.WriteComboStart(oParam.Name, False, oParam.DropDown, "" & oValue)
             End If
             If oParam.Units <> "" Then sh.writeText(" " & oParam.Units)
             If Not bParamValid Then sh.writeInvalid(sError)

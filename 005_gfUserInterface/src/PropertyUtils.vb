@@ -24,7 +24,7 @@ Public Class PropertyUtils
 
             Dim txt As New TextBox
             txt.Name = "txtParamValue" & i
-            txt.Text = safeCString(oParam.Value)
+            txt.Text = "" & oParam.Value
             txt.Tag = oParam
             txt.SetBounds(208, y, 250, 22)
             oToolTip.SetToolTip(txt, oParam.Comment)
