@@ -290,6 +290,12 @@ Public MustInherit Class uiElement
             ' A plain replace only asks for confirmation and loads no fragment.
             DoReplace = ConfirmOperation("Replace", bConfirmed)
         End If
+        ' A pasted or loaded copy gets ids of its own, so it is not taken for its original.
+        If DoReplace And Not oFragment Is Nothing Then
+            For Each oElement As XmlElement In oFragment.SelectNodes("//*[@guid]")
+                oElement.SetAttribute("guid", Guid.NewGuid.ToString())
+            Next
+        End If
 
     End Function
     Public Function CanPasteFragment(ByRef oXMLFragment As XmlDocument, ByVal sDestinationType As String) As Boolean

@@ -665,7 +665,7 @@ Public NotInheritable Class uiAction
 			If oMenuItem.FromPlugin Then
 				ParentEventHandler.InsertAction(Me, oPlugIn, bBefore)
 			Else
-				ParentEventHandler.InsertAction(Me, oFragment, bBefore)
+				ParentEventHandler.InsertAction(Me, oFragment.DocumentElement.FirstChild, bBefore)
 			End If
 		End If
 	End Function

@@ -168,6 +168,15 @@ Public NotInheritable Class uiEventHandler
                         Me.ReplaceAllActions(pEventDOM.DocumentElement().FirstChild)
                     End If
                 End If
+            Case eUiMenuCommand.Insert_Before, eUiMenuCommand.Insert_After
+                ' No current action: before puts the new one first, after appends it to the chain.
+                If Me.DoReplace(oMenuItem, pEventDOM, "Action", True, False) Then
+                    If oMenuItem.FromPlugin Then
+                        Me.InsertAction(Nothing, oMenuItem.PlugIn, oMenuItem.Mode = eUiMenuCommand.Insert_Before)
+                    Else
+                        Me.InsertAction(Nothing, pEventDOM.DocumentElement().FirstChild, oMenuItem.Mode = eUiMenuCommand.Insert_Before)
+                    End If
+                End If
             Case eUiMenuCommand.Remove
                 If MessageBox.Show("Are you sure that you want to remove this Event Handler?", "Remove Event Handler " & Name, MessageBoxButtons.YesNo) = DialogResult.Yes Then
                     ParentTool.RemoveEventHandler(Me)

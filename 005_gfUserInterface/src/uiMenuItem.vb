@@ -31,6 +31,9 @@ Public Class uiMenuItem
         mbTopLevel = bTopLevel
         moPlugIn = oPlugIn
         AddHandler Click, AddressOf oContextMenu.On_Click
+        OwnerDraw = True
+        AddHandler MeasureItem, AddressOf On_MeasureItem
+        AddHandler DrawItem, AddressOf On_DrawItem
     End Sub
 
     ''' <summary>

@@ -780,7 +780,8 @@ Public NotInheritable Class uiServer
 
 #End Region
 
-    Private Sub IfDirtyPromptForSave(ByVal sOperation As String)
+    Private Function IfDirtyPromptForSave(ByVal sOperation As String) As Boolean
+        IfDirtyPromptForSave = True
         If IsDirty Then
 
             Select Case MsgBox("Some tasks have changed.  Do you want to update the server before continuing?  (Otherwise your changes will be lost.)", vbQuestion + vbYesNoCancel, sOperation)
@@ -789,11 +790,11 @@ Public NotInheritable Class uiServer
                 Case MsgBoxResult.No
                     'do nothing.
                 Case MsgBoxResult.Cancel
-                    Exit Sub
+                    Return False
             End Select
 
         End If
-    End Sub
+    End Function
 
     Function SetReleaseCode(ByVal sReleaseCode As String) As Boolean
         Return moRemoteServer.SetReleaseCode(sReleaseCode)
@@ -817,7 +818,7 @@ Public NotInheritable Class uiServer
 
         End If
 
-        IfDirtyPromptForSave("Start Server")
+        If Not IfDirtyPromptForSave("Start Server") Then Exit Sub
 
         If moRemoteServer.StartServer() Then
             ' Reloads the workload after starting, which replaces any edits the user chose not to
@@ -829,7 +830,7 @@ Public NotInheritable Class uiServer
     End Sub
     Public Sub RestartServer()
 
-        IfDirtyPromptForSave("Restart Server")
+        If Not IfDirtyPromptForSave("Restart Server") Then Exit Sub
 
         If moRemoteServer.RestartServer() Then
             ' Unlike StartServer, a restart does not reload the task list.
@@ -964,7 +965,7 @@ Public NotInheritable Class uiServer
 
         If Not oNearestTask Is Nothing AndAlso oNearestTask.ParentServer Is oTask.ParentServer Then
             'Same server as current, insert after nearest task.
-            malTasks.Insert(malTasks.LastIndexOf(oNearestTask), oTask)
+            malTasks.Insert(malTasks.LastIndexOf(oNearestTask) + 1, oTask)
         Else
             'Different server to current, append add to end (for now...)
             malTasks.Add(oTask)
@@ -1072,6 +1073,7 @@ Public NotInheritable Class uiServer
                 sDisplay &= " [Connected - " & LastKnowServerStatus & "]"
         End Select
         If IsDirty Then sDisplay &= " *"
+        oCanvas.DrawString(sDisplay, drawFont, SystemBrushes.GrayText, mrectServer.X + server_task_margin, mrectServer.Y + server_task_margin)
 
     End Sub
 #End Region

@@ -253,7 +253,7 @@ Public NotInheritable Class uiTask
                 ' complete the add trigger....
                 ParentServer.DoAddTrigger(oMenuItem)
             Case eUiMenuCommand.Export_To_Image
-                SaveToBitmap("C:\temp\NORROFEN_Task_Images")
+                SaveToBitmap(IO.Path.Combine(IO.Path.GetTempPath(), "NORROFEN_Task_Images"))
             Case eUiMenuCommand.Save
                 ui.SaveElement(Me)
         End Select
@@ -277,10 +277,10 @@ Public NotInheritable Class uiTask
         Dim oHovered As uiElement = Nothing
 
         Me.Paint(oCanvas, rectClip, oSelected, oHovered)
-        Utils.CreateAllDirectories(sFilePath)
+        IO.Directory.CreateDirectory(sFilePath)
         ' Spaces become underscores and slashes and colons become hyphens, so the label forms a
         ' single file name inside sFilePath.
-        Dim sFileName As String = sFilePath & "\" & Label.Replace(" ", "_").Replace("\", "-").Replace("/", "-").Replace(":", "-")
+        Dim sFileName As String = IO.Path.Combine(sFilePath, Label.Replace(" ", "_").Replace("\", "-").Replace("/", "-").Replace(":", "-"))
         oBitmap.Save(sFileName & "_large.png", Imaging.ImageFormat.Png)
         ' The same bitmap is written under two names.
         oBitmap.Save(sFileName & ".png", Imaging.ImageFormat.Png)
