@@ -36,6 +36,7 @@ Public Class frmServers
                MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 ' Server then returns the local machine name, never an empty string.
                 txtServer.Text = ui.LocalMachineName
+                chkLocal.Checked = False
                 ' cmdOK has no DialogResult of its own, so the form closes only where one is set
                 ' here.
                 Me.DialogResult = DialogResult.OK

@@ -342,9 +342,9 @@ Public Class ui
 		Dim oProcess As Process
 		uiMessenger.WaitCursor()
 		For Each oProcess In Process.GetProcesses
-			' Like with no wildcard characters is an exact match here, and ToLower makes it
-			' case-insensitive. The process name has no ".exe" extension.
-			If oProcess.ProcessName.ToLower Like "goflowengine" Then
+			' The engine's process is NorrofenEngine; under Mono it is mono, with NorrofenEngine.exe
+			' on its command line.
+			If oProcess.ProcessName.ToLower Like "norrofenengine" OrElse (oProcess.ProcessName.ToLower Like "mono*" AndAlso IO.File.ReadAllText("/proc/" & oProcess.Id & "/cmdline").ToLower.Contains("norrofenengine.exe")) Then
 				bResult = True
 				Exit For
 			End If
@@ -358,7 +358,7 @@ Public Class ui
 		Dim oProcess As Process
 		Dim oStartInfo As ProcessStartInfo
 		Try
-			Dim sProcess As String = ApplicationPath() & "\NorrofenEngine.exe"
+			Dim sProcess As String = IO.Path.Combine(ApplicationPath(), "NorrofenEngine.exe")
 			If IO.File.Exists(sProcess) Then
 				oStartInfo = New ProcessStartInfo
 				oStartInfo.FileName = sProcess
@@ -395,9 +395,8 @@ Public Class ui
 		Dim sDefault As String
 		oLevels = [Enum].GetNames(GetType(gfInterface.egfMessageCodes))
 		sDefault = gfInterface.Utils.GetEnumName(eDefault)
+		cboLoggingLevel.Items.Clear()
 		For Each sLevel As String In oLevels
-			' Items are appended without clearing the list, so calling this twice lists every
-			' level twice.
 			iListItem = cboLoggingLevel.Items.Add(sLevel)
 			If sDefault = sLevel Then
 				cboLoggingLevel.SelectedIndex = iListItem

@@ -175,10 +175,7 @@ Public Class uiServerConnectionManager
 
         If GetServerByName(sServer) Is Nothing Then
 
-            bVirtual = True
-
-            If sServer.ToLower() = ui.LocalMachineName Then
-                bVirtual = False
+            If Not bVirtual AndAlso sServer.ToLower() = ui.LocalMachineName Then
                 '   See if I can start the engine
                 If Not ui.IsEngineRunning() Then
                     If MsgBox("The NORROFEN Engine is not running on this machine." & vbNewLine & _
@@ -350,6 +347,8 @@ Public Class uiServerConnectionManager
 
         If moTimer Is Nothing Then
             moTimer = New Timers.Timer(2000)
+            ' Its checks show and hide the log, which only the GUI thread may do.
+            moTimer.SynchronizingObject = ui.mainForm
         End If
 
         '   The timer checks to see if the server connect has failed.
@@ -403,7 +402,7 @@ Public Class uiServerConnectionManager
 
             If bReturned Then
                 RaiseStatusMessage("All connections returned " & IIf(bOK, "OK", "but some couldn't be connected."))
-                ui.ShowLog(bOK And ui.display_log_window, True)
+                ui.ShowLog(Not bOK Or ui.display_log_window, True)
             Else
                 If miRetriesLeft = 0 Then
                     RaiseStatusMessage("Some servers could not be connected in a reasonable time.")
@@ -669,6 +668,7 @@ Public Class uiServerConnectionManager
         Dim optionsHTTP As Hashtable
 
         oClientProvider = New BinaryClientFormatterSinkProvider
+        oClientProvider.Next = New gfComInterface.ReplyClosingSinkProvider
         oServerProvider = New BinaryServerFormatterSinkProvider
         oServerProvider.TypeFilterLevel = TypeFilterLevel.Full
 
