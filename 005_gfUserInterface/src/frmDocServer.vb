@@ -598,6 +598,8 @@ Public Class frmDocServer
 
     Private Sub mnuServerConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuServerConnect.Click
         moServer.Connect()
+        mnuServerDisconnect.Enabled = True
+        ui.mainForm.updateToolbarFromMenu()
     End Sub
 
     Private Sub mnuServerDisconnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuServerDisconnect.Click

@@ -18,9 +18,6 @@ Public Class frmServerProperties
 
             Me.SuspendLayout()
 
-            mbAutoStartChanged = False
-            mbConnectionChanged = False
-            mbUserPassChanged = False
             txtMachineName.Text = moSelectedServer.Name
             lblVirtual.Visible = moSelectedServer.Local
             cboProtocol.Text = moSelectedServer.ConnectionProtocol
@@ -36,6 +33,10 @@ Public Class frmServerProperties
             End If
 
             ui.InitLogingLevelCombo(cboLoggingLevel, moSelectedServer.LoggingLevel)
+            ' The fills above raise the changed handlers; only the user's own edits count.
+            mbAutoStartChanged = False
+            mbConnectionChanged = False
+            mbUserPassChanged = False
 
             lnkSendEmail.Visible = False
             Label4.Visible = False
@@ -173,7 +174,7 @@ Public Class frmServerProperties
              "&body=Registration Code: #" & sRegistrationCode & "#"
 
             ' A mailto string is opened by the default mail program through the shell.
-            System.Diagnostics.Process.Start(sProcessStartString)
+            ShellOpen(sProcessStartString)
 
         Catch ex As Exception
             LocalRaiseError(ex)
@@ -193,14 +194,15 @@ Public Class frmServerProperties
         If moSelectedServer.IsConnectionValid Or (moSelectedServer.StatusCode = gfInterface.eServerStatus.eInErrorState) Then
             'Successful Open.
             chkAutoStart.Checked = moSelectedServer.AutoStart
+            mbAutoStartChanged = False
             'get status, and see if this is still unregistered:
             bIsUnregistered = False
-            ' The match is case-sensitive and finds the word anywhere in the status text.
-            If moSelectedServer.Status.IndexOf("Unregistered") >= 0 Then
+            ' The engine's licence tells; its status does not tell a trial from a registered copy.
+            If moSelectedServer.LicenceStatus <> GetEnumName(gfInterface.Registration.eRegistrationState.regRegistered) Then
                 bIsUnregistered = True
             End If
-            txtStatus.Text = IIf(bIsUnregistered, "Registered Server: ", "") + moSelectedServer.Status
-            If Not bIsUnregistered Then
+            txtStatus.Text = IIf(bIsUnregistered, "", "Registered Server: ") + moSelectedServer.Status
+            If bIsUnregistered Then
                 lnkSendEmail.Visible = True
                 Label4.Visible = True
                 txtReleaseCode.Visible = True

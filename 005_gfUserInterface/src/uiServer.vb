@@ -243,6 +243,7 @@ Public NotInheritable Class uiServer
 
             If meLastKnowServerStatus = eServerStatus.Invalid_User Or meLastKnowServerStatus = eServerStatus.Disconnected Then
                 meConnectionStatus = eConnectionStatus.could_not_connect
+                mbConnectionReturned = True
                 RaiseMessage("Couldn't connect because " & GetEnumName(meLastKnowServerStatus).Replace("_", " "), egfMessageCodes.gfWarning)
                 RaiseStateChanged(server_states.disconnected)
             Else
@@ -327,9 +328,7 @@ Public NotInheritable Class uiServer
         Try
             If IsConnectionValid Then
                 moRemoteServer.Disconnect(moEventHandlerClient)
-            ElseIf bHideError Then
-                ' The alert is raised only when bHideError is True. DoCommand passes False, so
-                ' disconnecting an unconnected server from the menu shows nothing.
+            ElseIf Not bHideError Then
                 RaiseMessage("Cannot disconnect because it is not connected.", egfMessageCodes.gfWarning)
             End If
             ' Cleared whether or not the remote disconnect ran. With the WithEvents field set to
@@ -471,6 +470,11 @@ Public NotInheritable Class uiServer
             Else
                 Return ""
             End If
+        End Get
+    End Property
+    Public ReadOnly Property LicenceStatus() As String
+        Get
+            Return moRemoteServer.GetLicenceStatus()
         End Get
     End Property
 #End Region
@@ -833,7 +837,8 @@ Public NotInheritable Class uiServer
         If Not IfDirtyPromptForSave("Restart Server") Then Exit Sub
 
         If moRemoteServer.RestartServer() Then
-            ' Unlike StartServer, a restart does not reload the task list.
+            ' The restarted tasks carry new ids; reloading them ties the engine's messages to the drawing.
+            RevertToServerWorkload()
             RaiseStateChanged(server_states.started)
         Else
             RaiseMessage("Could not restart server", egfMessageCodes.Error_)
@@ -907,7 +912,8 @@ Public NotInheritable Class uiServer
             Case eUiMenuCommand.Disconnect
                 Disconnect(False)
             Case eUiMenuCommand.Exclude
-                ExcludeServer()
+                ' Closing the document excludes the server.
+                mfrmServerForm.Close()
             Case eUiMenuCommand.Save_Tasks
                 UpdateServer()
             Case eUiMenuCommand.Revert_Tasks
