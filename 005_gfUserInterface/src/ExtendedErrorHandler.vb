@@ -76,7 +76,7 @@ Public Class ExtendedErrorHandler
 
             TheMessage.BodyFormat = MailFormat.Text
             TheMessage.To = sToAddress
-            TheMessage.From = "NORROFEN"
+            TheMessage.From = "NORROFEN <norrofen@" & Net.Dns.GetHostName() & ">"
             TheMessage.Subject = "NORROFEN Error Report"
             TheMessage.Body = "Please find the error report attached."
 
