@@ -104,6 +104,8 @@ Public Class NORROFENEngine
 
 				moTaskManager.StopServer()
 				moTaskManager.CloseServer()
+				' Frees the name NORROFENEngine for an engine started again in this process.
+				RemotingServices.Disconnect(moTaskManager)
 
 			End If
 
