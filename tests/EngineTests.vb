@@ -11,7 +11,7 @@ End Class
 <Collection("Engine")>
 Public Class EngineTests
 
-    Private Class TestService
+    Friend Class TestService
         Inherits NORROFENEngineService
         Public Sub StartService()
             OnStart(Nothing)
