@@ -642,7 +642,7 @@ Public Class frmDocServer
             ' stays there even if starting the mail client throws.
             Clipboard.SetDataObject(xml)
 
-            Process.Start("Mailto:support@workflow-vendor.example?subject=NORROFEN " + ui.Version + " workflow &body=Server workload  " + moServer.Name + ":" + xml)
+            ShellOpen("Mailto:support@workflow-vendor.example?subject=NORROFEN " + ui.Version + " workflow &body=Server workload  " + moServer.Name + ":" + xml)
         Catch ex As Exception
             uiMessenger.RaiseMessage(Utils_Errors.FormatError(ex), egfMessageCodes.gfWarning)
         End Try
