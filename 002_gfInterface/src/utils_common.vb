@@ -75,7 +75,7 @@ Partial Public Class Utils
         objStreamWriter.Write("exit" & System.Environment.NewLine)
         Dim cmdOuput As String = objStreamReader.ReadToEnd()
         Dim cmdErrorsOutput As String = errorsReader.ReadToEnd()
-        If Not objProcess.HasExited Then
+        If Not objProcess.WaitForExit(1000) Then
             objProcess.Kill()
         End If
 
