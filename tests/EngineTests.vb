@@ -3,6 +3,11 @@ Imports gfInterface
 Imports gfInterface.gfComInterface
 Imports NorrofenEngine
 
+' The toolbox tests drive windows under X while the core tests' task threads pump messages (each
+' trigger calls DoEvents); Mono's X11 driver once crashed with both at once, so the test classes
+' run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' The engine tests share port 59153 and the registry's engine user, so they run alone.
 <CollectionDefinition("Engine", DisableParallelization:=True)>
 Public Class EngineCollection
