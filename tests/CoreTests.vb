@@ -161,6 +161,7 @@ Public Class CoreTests
 
     <Fact>
     Public Sub SharedResource_OneApplicationTakenInTurn()
+        Dim iCreated As Integer = TestExternalApp.Created
         Dim oResource As gfExternalApp = gfSharedResourceManager.getSharedResource(GetType(TestExternalApp))
         Try
             Assert.Same(oResource, gfSharedResourceManager.getSharedResource(GetType(TestExternalApp)))
@@ -178,7 +179,31 @@ Public Class CoreTests
             oThread.Start()
             oThread.Join()
             Assert.Same(oApp, oOther)
-            Assert.Equal(1, TestExternalApp.Created)
+            Assert.Equal(iCreated + 1, TestExternalApp.Created)
+        Finally
+            gfSharedResourceManager.CloseSharedResources()
+        End Try
+    End Sub
+
+    Private Class OtherExternalApp
+        Inherits TestExternalApp
+        Public Watched As New Threading.ManualResetEvent(False)
+        Public Overrides Sub WatchApplication()
+            Watched.Set()
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub SharedResource_EachApplicationItsOwn_MadeAndWatchedAgainAfterClose()
+        Try
+            Dim oFirst As Object = gfSharedResourceManager.getSharedResource(GetType(TestExternalApp)).GetInstance()
+            Dim oResource As OtherExternalApp = gfSharedResourceManager.getSharedResource(GetType(OtherExternalApp))
+            Dim oOther As Object = oResource.GetInstance()
+            Assert.NotSame(oFirst, oOther)
+            gfSharedResourceManager.CloseSharedResources()
+            oResource = gfSharedResourceManager.getSharedResource(GetType(OtherExternalApp))
+            Assert.NotSame(oOther, oResource.GetInstance())
+            Assert.True(oResource.Watched.WaitOne(5000))
         Finally
             gfSharedResourceManager.CloseSharedResources()
         End Try

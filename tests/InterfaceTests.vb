@@ -12,6 +12,37 @@ Public Class InterfaceTests
     End Sub
 
     <Fact>
+    Public Sub CompareStringArray_AListThatRunsOutReportsNoMore()
+        Dim aAdded, aRemoved As ArrayList
+        Utils.CompareStringArray(New ArrayList({"a", "c", "d"}), New ArrayList({"a", "b", "d", "e"}), aAdded, aRemoved)
+        Assert.Equal(New Object() {"b", "e"}, aAdded.ToArray())
+        Assert.Equal(New Object() {"c"}, aRemoved.ToArray())
+        Utils.CompareStringArray(New ArrayList({"a", "b", "d", "e"}), New ArrayList({"a", "c", "d"}), aAdded, aRemoved)
+        Assert.Equal(New Object() {"c"}, aAdded.ToArray())
+        Assert.Equal(New Object() {"b", "e"}, aRemoved.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub NegativeMatrix_TurnsRedIntoCyan()
+        Dim oRed As New Drawing.Bitmap(1, 1)
+        oRed.SetPixel(0, 0, Drawing.Color.Red)
+        Dim oOut As New Drawing.Bitmap(1, 1)
+        Dim oAttributes As New Drawing.Imaging.ImageAttributes
+        oAttributes.SetColorMatrix(Utils.ConvertToNegativeMatrix())
+        Using oGraphics As Drawing.Graphics = Drawing.Graphics.FromImage(oOut)
+            oGraphics.DrawImage(oRed, New Drawing.Rectangle(0, 0, 1, 1), 0, 0, 1, 1, Drawing.GraphicsUnit.Pixel, oAttributes)
+        End Using
+        Assert.Equal(Drawing.Color.Cyan.ToArgb(), oOut.GetPixel(0, 0).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub SplitToHashTable_SplitsOnItsDelimiter()
+        Dim oHash As Hashtable = Utils.SplitToHashTable("a;b,c", ",")
+        Assert.Equal(2, oHash.Count)
+        Assert.True(oHash.ContainsKey("a;b") AndAlso oHash.ContainsKey("c"))
+    End Sub
+
+    <Fact>
     Public Sub StringFormatter_PictureCaseAndWeekday()
         Dim oFormat As New Utils.stringFormatter
         Assert.Equal("AB**", String.Format(oFormat, "{0:U****}", "ab"))

@@ -1,15 +1,15 @@
 Imports System.Threading
 
 ''' <summary>
-''' Every field is Shared, so all instances of every subclass share one mutex, one watcher thread,
-''' one wait time and one application object.
+''' Each instance (one for each application that gfSharedResourceManager keeps by name) has its own
+''' mutex, watcher thread, wait time and application object.
 ''' </summary>
 Public MustInherit Class gfExternalApp
 #Region "Declarations"
-  Private Shared moAppMutex As Mutex
-  Private Shared moWatcherThread As Thread
-  Private Shared miDefaultWaitSecs As Integer
-  Protected Shared moApplication As Object
+  Private moAppMutex As Mutex
+  Private moWatcherThread As Thread
+  Private miDefaultWaitSecs As Integer
+  Protected moApplication As Object
 #End Region
 
 #Region "Shared Reference Counter"
@@ -25,8 +25,7 @@ Public MustInherit Class gfExternalApp
 
 #Region "Constructor"
   ''' <summary>
-  ''' Sets the Shared wait time, so creating any instance changes the wait for all existing
-  ''' holders.
+  ''' Sets this instance's wait time.
   ''' </summary>
   Public Sub New(ByVal iDefaultWaitSecs As Integer)
     miDefaultWaitSecs = iDefaultWaitSecs
@@ -41,7 +40,7 @@ Public MustInherit Class gfExternalApp
   ''' <summary>
   ''' Created on first use, and created again after Close has discarded it.
   ''' </summary>
-  Private Shared ReadOnly Property AppMutex() As Mutex
+  Private ReadOnly Property AppMutex() As Mutex
     Get
       If moAppMutex Is Nothing Then
         moAppMutex = New Mutex
@@ -51,14 +50,14 @@ Public MustInherit Class gfExternalApp
   End Property
 
   ''' <summary>
-  ''' Because the state is Shared, closing any one instance closes the mutex and stops the watcher
-  ''' for every instance.
+  ''' Closes the mutex, stops the watcher and lets go of the application: the next use makes a new one.
   ''' </summary>
   Public Overridable Sub Close()
     If moAppMutex IsNot Nothing Then
       moAppMutex.Close()
       moAppMutex = Nothing
     End If
+    moApplication = Nothing
     AbortWatcher()
   End Sub
 

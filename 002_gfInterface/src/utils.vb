@@ -647,7 +647,7 @@ Public Class Utils
         MatrixItems(1) = New Single() {0, -1, 0, 0, 0}
         MatrixItems(2) = New Single() {0, 0, -1, 0, 0}
         MatrixItems(3) = New Single() {0, 0, 0, 1, 0}
-        MatrixItems(4) = New Single() {0, 0, 0, 0, 1}
+        MatrixItems(4) = New Single() {1, 1, 1, 0, 1}
 
         cm = New ColorMatrix(MatrixItems)
 
@@ -985,7 +985,7 @@ Public Class Utils
         Dim sTemp As String
         Dim aHash As Object = New Hashtable()
 
-        For Each sTemp In sString.Split(";")
+        For Each sTemp In sString.Split(sDelim)
             aHash.Add(sTemp, Nothing)
         Next
 

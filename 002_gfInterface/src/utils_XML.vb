@@ -97,14 +97,18 @@ Partial Public Class Utils
         Do
             If iCount1Now < alString1.Count Then
                 sVal1 = CType(alString1(iCount1Now), String)
+            Else
+                sVal1 = Nothing
             End If
 
             If iCount2Now < alString2.Count Then
                 sVal2 = CType(alString2(iCount2Now), String)
+            Else
+                sVal2 = Nothing
             End If
 
             ' String.Compare is culture-sensitive and case-sensitive, and it places Nothing before
-            ' any string. An exhausted side's value therefore sorts first and is never reported.
+            ' any string. An exhausted side's value is Nothing: it sorts first and is never reported.
             Select Case String.Compare(sVal1, sVal2)
 
                 Case 0 'Value1 = Value2
@@ -130,7 +134,9 @@ Partial Public Class Utils
 
                 Case Is > 0 ' value1 > value 2
 
-                    asAdded.Add(sVal2)
+                    If Not sVal2 Is Nothing Then
+                        asAdded.Add(sVal2)
+                    End If
                     iCount2Now += 1
 
                     'exit array
