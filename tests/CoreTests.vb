@@ -51,7 +51,8 @@ Public Class CoreTests
 
     <Fact>
     Public Sub StopServer_StopsASleepingTaskWithinSeconds()
-        Run(Task("EVERY 1h", msOut, "run").Replace("</trigger>", "<on_event name=""on_stop""><action name=""append_line""><param name=""file"">" & msOut & "</param><param name=""text"">stopped</param></action></on_event></trigger>"))
+        ' A month away: the trigger waits for it though that is more milliseconds than an Integer holds.
+        Run(Task("EVERY 1m", msOut, "run").Replace("</trigger>", "<on_event name=""on_stop""><action name=""append_line""><param name=""file"">" & msOut & "</param><param name=""text"">stopped</param></action></on_event></trigger>"))
         WaitForLines(1)
         Dim oWatch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
         Assert.True(moTM.StopServer())
@@ -63,6 +64,14 @@ Public Class CoreTests
         oWatch = Diagnostics.Stopwatch.StartNew()
         Assert.True(moTM.StopServer())
         Assert.InRange(oWatch.Elapsed.TotalSeconds, 0, 5)
+    End Sub
+
+    <Fact>
+    Public Sub Startup_RunsOnceWhenTheTasksStart()
+        Run(Task("STARTUP", msOut, "once"))
+        WaitForLines(1)
+        Threading.Thread.Sleep(2000)
+        Assert.Equal({"once"}, File.ReadAllLines(msOut))
     End Sub
 
     <Fact>
@@ -140,6 +149,34 @@ Public Class CoreTests
         Assert.False(bIsTrigger)
         Assert.NotNull(oManager.CreateAction("append_line"))
         Assert.NotNull(oManager.CreateTrigger("dummy_trigger"))
+    End Sub
+
+    Public Class count_line
+        Inherits gfAction
+        Public LineCount As New gfValueClass("LineCount")
+        Public Shared Texts As New ArrayList
+        Public Function Execute(Optional ByVal text As String = "") As eReturnCode
+            Texts.Add(text)
+            Raise_SetValue(LineCount, Texts.Count)
+            Return eReturnCode.Return_KeepProcessing
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub Value_NamedWithCapitals_IsSubstituted()
+        Dim bIsTrigger As Boolean
+        Dim oManager As New gfPluginManager(GetType(count_line).Assembly.Location, GetType(count_line).FullName, bIsTrigger)
+        Dim oDoc As New XmlDocument
+        oDoc.LoadXml("<trigger name=""dummy_trigger""><param name=""schedule"">EVERY 1h</param><on_event name=""on_timer""><action name=""count_line""><param name=""text"">first</param></action><action name=""count_line""><param name=""text"">after {LineCount}</param></action></on_event></trigger>")
+        Dim oTrigger As gfTrigger = oManager.CreateTrigger("dummy_trigger")
+        oTrigger.Initialise(oDoc.DocumentElement, Now, oManager, New gfTaskManager)
+        oTrigger.StartThread()
+        Dim dEnd As Date = Now.AddSeconds(15)
+        Do While count_line.Texts.Count < 2 AndAlso Now < dEnd
+            Threading.Thread.Sleep(100)
+        Loop
+        oTrigger.RequestStop()
+        Assert.Equal(New Object() {"first", "after 1"}, count_line.Texts.ToArray())
     End Sub
 
     Private Class TestExternalApp

@@ -6,6 +6,8 @@ Public Class InterfaceTests
     Public Sub Scheduling_Every_At_Never()
         Dim dLast As New Date(2024, 1, 3, 10, 0, 0) ' a Wednesday
         Assert.Equal(dLast.AddMinutes(10), Utils.CalcNextRunTime(dLast, "EVERY 10n"))
+        Assert.Equal(dLast.AddDays(14), Utils.CalcNextRunTime(dLast, "EVERY 2w"))
+        Assert.Equal(dLast.AddYears(1), Utils.CalcNextRunTime(dLast, "EVERY 1y"))
         Assert.Equal(New Date(2024, 1, 5, 9, 0, 0), Utils.CalcNextRunTime(dLast, "AT 09:00 mon,fri"))
         Assert.Equal(New Date(2024, 1, 3, 11, 0, 0), Utils.CalcNextRunTime(dLast, "AT 11:00"))
         Assert.True(Utils.CalcNextRunTime(dLast, "NEVER") > Now.AddDays(9))

@@ -103,10 +103,10 @@ Partial Public MustInherit Class gfTool
         ' The base element is set up from the same node before any parameters or handlers are
         ' read.
         Initialise(oObjectNode, oTaskManager)
-        ' With Nothing the tool owns a fresh table. Otherwise it shares the caller's table, so
-        ' values set here are seen by everyone holding it.
+        ' With Nothing the tool owns a fresh table, whose names are found whatever their case.
+        ' Otherwise it shares the caller's table, so values set here are seen by everyone holding it.
         If htValues Is Nothing Then
-            mhtValues = New Hashtable
+            mhtValues = New Hashtable(StringComparer.OrdinalIgnoreCase)
         Else
             mhtValues = htValues
         End If

@@ -306,9 +306,10 @@ Public Class Utils
     End Function
 
     ''' <summary>
-    ''' The unit text from SplitInterval goes straight to DateAdd as its interval code. It must be a
-    ''' code DateAdd accepts ("s", "n", "h", "d", "ww", ...). Note that "m" adds months, not
-    ''' minutes.
+    ''' The unit text from SplitInterval goes to DateAdd as its interval code. It must be a
+    ''' code DateAdd accepts ("s", "n", "h", "d", "ww", ...), or the WHEN group's "w" (weeks) and
+    ''' "y" (years), which DateAdd would read as weekday and day of year. Note that "m" adds
+    ''' months, not minutes.
     ''' </summary>
     Public Shared Function CalcNextRunTime_Duration(ByVal dLastRun As Date, ByVal sDuration As String) As Date
         'STD DURATION calcuations
@@ -316,6 +317,8 @@ Public Class Utils
         Dim sInterval As String
 
         SplitInterval(sDuration, iDuration, sInterval)
+        If sInterval = "w" Then sInterval = "ww"
+        If sInterval = "y" Then sInterval = "yyyy"
         Return DateAdd(sInterval, iDuration, dLastRun)
 
     End Function
@@ -345,7 +348,8 @@ Public Class Utils
 
         Select Case (sVerb)
             Case "STARTUP"
-                dNextRun = Now
+                ' Run once, when the tasks start: after that no run is due.
+                dNextRun = Date.MaxValue
             Case "AT"
                 ' An empty day list means every day. Names are lowercased later, so "Thur" matches
                 ' "thur".
