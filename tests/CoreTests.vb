@@ -88,15 +88,22 @@ Public Class CoreTests
     Private Class TestClient
         Implements gfComInterface.IClient
         Public Codes As New ArrayList
+        Public Messages As New ArrayList
+        Public Gate As New Threading.ManualResetEvent(True)
+        Public Busy, MostBusy As Integer
         Public ReadOnly Property Name() As String Implements gfComInterface.IClient.Name
             Get
                 Return "test client"
             End Get
         End Property
         Public Function ReceiveMessage(ByVal message As String, ByVal guidID As Guid, ByVal eMessageCode As egfMessageCodes) As Object Implements gfComInterface.IClient.ReceiveMessage
+            MostBusy = Math.Max(MostBusy, Threading.Interlocked.Increment(Busy))
+            Gate.WaitOne()
             SyncLock Codes
                 Codes.Add(eMessageCode)
+                Messages.Add(message)
             End SyncLock
+            Threading.Interlocked.Decrement(Busy)
             Return Nothing
         End Function
     End Class
@@ -111,6 +118,29 @@ Public Class CoreTests
         Assert.Contains(egfMessageCodes.action_completion, aCodes.ToArray())
         Assert.All(aCodes.ToArray(), Sub(o) Assert.True(CType(o, egfMessageCodes) >= egfMessageCodes.action_completion))
         Assert.DoesNotContain(egfMessageCodes.Information, aCodes.ToArray())
+        ' The designer follows the engine's state by these, at any level.
+        Assert.Contains(egfMessageCodes.Server_started_message, aCodes.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Subscribers_GetTheirMessagesInOrder_OneAtATime_UntilDisconnected()
+        Dim aoClients() As TestClient = {New TestClient, New TestClient, New TestClient}
+        moTM = New gfTaskManager
+        For Each oClient As TestClient In aoClients
+            Assert.True(moTM.SubscribeForEvents(oClient, egfMessageCodes.Debug))
+        Next
+        aoClients(0).Gate.Reset()
+        For i As Integer = 1 To 5
+            moTM.Raise_Message("m" & i, egfMessageCodes.Information)
+        Next
+        Threading.Thread.Sleep(500)
+        aoClients(0).Gate.Set()
+        Assert.True(moTM.Disconnect(aoClients(2)))
+        moTM.Raise_Message("after", egfMessageCodes.Information)
+        Assert.True(DesignerFixture.WaitFor(Function() aoClients(0).Messages.Count = 6 AndAlso aoClients(1).Messages.Count = 6 AndAlso aoClients(2).Messages.Count = 6))
+        Assert.Equal(New Object() {"m1", "m2", "m3", "m4", "m5", "after"}, aoClients(0).Messages.ToArray())
+        Assert.Equal(1, aoClients(0).MostBusy)
+        Assert.Equal("Engine Watcher removed.", aoClients(2).Messages(5))
     End Sub
 
     <Fact>

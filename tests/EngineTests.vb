@@ -70,7 +70,17 @@ Public Class EngineTests
     Public Sub Window_ShowsMessagesNewestFirst_CutAt5000()
         Dim oWindow As New NORROFENEngineWindow
         Dim txtLog As Control = oWindow.Controls.Find("txtLog", True)(0)
-        oWindow.moEngine_ServerMessage("first")
+        ' A message raised on a task's thread is shown by the window's own thread.
+        Dim iShownOn As Integer
+        AddHandler txtLog.TextChanged, Sub() iShownOn = Threading.Thread.CurrentThread.ManagedThreadId
+        Dim oTask As New Threading.Thread(Sub() oWindow.moEngine_ServerMessage("first"))
+        oTask.Start()
+        oTask.Join()
+        Dim dEnd As Date = Now.AddSeconds(10)
+        Do While txtLog.Text = "" AndAlso Now < dEnd
+            Application.DoEvents()
+        Loop
+        Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, iShownOn)
         oWindow.moEngine_ServerMessage("second")
         Assert.StartsWith("second" & vbCrLf & "first", txtLog.Text)
         oWindow.moEngine_ServerMessage(New String("x"c, 6000))

@@ -505,7 +505,10 @@ Public Class gfTaskManager
         Dim iPos As Integer
         Dim oClient As clientConnection
 
-        iPos = m_Clients.BinarySearch(client)
+        ' The clients are in no order: each is compared in turn.
+        For iPos = m_Clients.Count - 1 To 0 Step -1
+            If CType(m_Clients.Item(iPos), clientConnection).CompareTo(client) = 0 Then Exit For
+        Next
 
         If iPos >= 0 Then
             oClient = CType(m_Clients.Item(iPos), clientConnection)
@@ -610,6 +613,8 @@ Public Class clientConnection
     Private miLogginLevel As egfMessageCodes
     Private msName As String
     Private miFailCount As Integer = 0
+    Private moQueue As New Queue
+    Private mbSending As Boolean
 
     Public Sub New(ByRef oClient As gfComInterface.IClient, ByVal iLogginLevel As egfMessageCodes)
         moClient = oClient
@@ -617,12 +622,21 @@ Public Class clientConnection
         msName = moClient.Name
     End Sub
 
+    ' The messages are queued and sent in order by one thread of this client's own, started when
+    ' there are messages to send: a slow client holds no thread of the engine's pool.
     Public Function FireEventClient(ByVal message As String, ByVal guidID As System.Guid, ByVal eMessageCode As egfMessageCodes) As Boolean
-        Dim async As New delFireEventClient(AddressOf asyncFireEventClient)
         Try
 
             If eMessageCode >= miLogginLevel Then
-                async.BeginInvoke(message, guidID, eMessageCode, Nothing, Nothing)
+                SyncLock moQueue
+                    moQueue.Enqueue(New Object() {message, guidID, eMessageCode})
+                    If Not mbSending Then
+                        mbSending = True
+                        Dim oSender As New Threading.Thread(AddressOf SendMessages)
+                        oSender.IsBackground = True
+                        oSender.Start()
+                    End If
+                End SyncLock
             End If
 
         Catch ex As Exception
@@ -632,6 +646,20 @@ Public Class clientConnection
 
     End Function
 
+
+    Private Sub SendMessages()
+        Dim aMessage() As Object
+        Do
+            SyncLock moQueue
+                If moQueue.Count = 0 Then
+                    mbSending = False
+                    Exit Sub
+                End If
+                aMessage = CType(moQueue.Dequeue(), Object())
+            End SyncLock
+            asyncFireEventClient(CStr(aMessage(0)), CType(aMessage(1), Guid), CType(aMessage(2), egfMessageCodes))
+        Loop
+    End Sub
 
     Private Sub asyncFireEventClient(ByVal message As String, ByVal guidID As System.Guid, ByVal eMessageCode As egfMessageCodes)
         Try
@@ -658,6 +686,4 @@ Public Class clientConnection
         End If
 
     End Function
-
-    Public Delegate Sub delFireEventClient(ByVal message As String, ByVal guidID As System.Guid, ByVal eMessageCode As egfMessageCodes)
 End Class

@@ -1,19 +1,20 @@
 ''' <summary>
 ''' Message codes, from the least to the most severe: a subscriber receives the codes at or above
-''' the logging level it asked for.
+''' the logging level it asked for. The designer follows the engine's state by the messages that
+''' rank last, so a subscriber at any level receives them.
 ''' </summary>
 Public Enum egfMessageCodes
     Debug = 0
-    Clean_Workflow_message
     Information
-    Server_started_message
-    Server_stopped_message
-    Server_disconnected_message
     action_completion
     gfWarning
     Failure
     Error_
     CriticalError
+    Clean_Workflow_message
+    Server_started_message
+    Server_stopped_message
+    Server_disconnected_message
 End Enum
 
 ''' <summary>

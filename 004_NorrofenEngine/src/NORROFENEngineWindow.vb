@@ -14,6 +14,9 @@ Public Class NORROFENEngineWindow
 
 		'This call is required by the Windows Form Designer.
 		InitializeComponent()
+        ' The window is hidden at start: its handle is made now, so messages from other threads can
+        ' be handed to its thread from the first one on.
+        CreateHandle()
 
         ' Assigning the WithEvents field attaches the ServerMessage handler, so messages arrive
         ' only after this line.
@@ -28,6 +31,11 @@ Public Class NORROFENEngineWindow
     Private WithEvents moEngine As NORROFENEngine
     Public Sub moEngine_ServerMessage(ByVal sMessage As String) Handles moEngine.ServerMessage
         Try
+            ' Task and remoting threads raise messages too; the text box is touched on its own thread.
+            If InvokeRequired Then
+                BeginInvoke(New NORROFENEngine.ServerMessageEventHandler(AddressOf moEngine_ServerMessage), sMessage)
+                Return
+            End If
             With Me.txtLog
                 ' New messages go on top and the text is cut to its first 5000 characters, so the
                 ' oldest lines drop off. For example, 4990 existing characters plus a 20-character
