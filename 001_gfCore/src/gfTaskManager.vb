@@ -623,11 +623,12 @@ Public Class clientConnection
     End Sub
 
     ' The messages are queued and sent in order by one thread of this client's own, started when
-    ' there are messages to send: a slow client holds no thread of the engine's pool.
+    ' there are messages to send: a slow client holds no thread of the engine's pool. The status
+    ' messages, ranked above CriticalError, reach a client at any level.
     Public Function FireEventClient(ByVal message As String, ByVal guidID As System.Guid, ByVal eMessageCode As egfMessageCodes) As Boolean
         Try
 
-            If eMessageCode >= miLogginLevel Then
+            If eMessageCode >= miLogginLevel OrElse eMessageCode > egfMessageCodes.CriticalError Then
                 SyncLock moQueue
                     moQueue.Enqueue(New Object() {message, guidID, eMessageCode})
                     If Not mbSending Then

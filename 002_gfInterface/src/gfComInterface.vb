@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Message codes, from the least to the most severe: a subscriber receives the codes at or above
 ''' the logging level it asked for. The designer follows the engine's state by the messages that
-''' rank last, so a subscriber at any level receives them.
+''' rank above CriticalError, which a subscriber at any level receives.
 ''' </summary>
 Public Enum egfMessageCodes
     Debug = 0
