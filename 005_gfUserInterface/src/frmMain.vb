@@ -98,6 +98,8 @@ Public Class frmMain
 
     Public Sub CloseNORROFEN()
 
+        ' Load left the form disabled, and Mono ignores Close on a disabled form.
+        Me.Enabled = True
         Me.Close()
 
     End Sub
@@ -142,7 +144,8 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Returns True only when the window may close. Settings are saved before the dirty prompt, so
+    ''' Returns True only when the window may close. Settings, loaded by StartNORROFEN just before it
+    ''' makes the server manager, are saved only where it exists, before the dirty prompt, so
     ''' Cancel still keeps them. Yes updates the servers, No disconnects without updating, and
     ''' Cancel returns False. After an exception the error is shown and False is returned, unless
     ''' the server manager was already missing.
@@ -154,8 +157,8 @@ Public Class frmMain
         Try
             SetStatus("Saving settings")
 
-            SaveSettings()
             If Not ui.ServerManager Is Nothing Then
+                SaveSettings()
                 ui.ServerManager.SaveConfig()
             End If
 
