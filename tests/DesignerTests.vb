@@ -217,6 +217,22 @@ Public Class DesignerTests
     End Sub
 
     <Fact>
+    Public Sub Splash_ClosesAtTheEndOfItsCountdown_WhileNewConnectionIsOpen()
+        Dim oSplash As frmAbout = F.OnGui(Function()
+                                              Dim oNew As New frmAbout
+                                              oNew.DisplayAsSplash(ui.mainForm)
+                                              Return oNew
+                                          End Function)
+        Dim oDialog As Form = Nothing
+        F.Modal(Sub() DesignerFixture.Item(ui.mainForm.Menu, "Server", "New &Connection").PerformClick(), Function(w)
+                                                                                                          oDialog = w
+                                                                                                          Return w.Text
+                                                                                                      End Function)
+        Assert.True(DesignerFixture.WaitFor(Function() F.OnGui(Function() oSplash.IsDisposed)))
+        F.OnGui(Sub() oDialog.Close())
+    End Sub
+
+    <Fact>
     Public Sub MainWindow_TilesAndTabsTwoDocuments_ToolbarFollowsTheMenus_HelpGoesToXdgOpen()
         Dim oOther As WeifenLuo.WinFormsUI.DockContent = Nothing
         Dim oMain As frmMain = ui.mainForm

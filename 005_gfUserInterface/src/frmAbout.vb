@@ -258,6 +258,9 @@ Public Class frmAbout
 
         ' Another means the user is reading tips, so the window waits for Close instead.
         If Not mbAnotherClicked Then
+            ' A modal dialog opened meanwhile has disabled this window, and Mono ignores Close on a
+            ' disabled form.
+            Me.Enabled = True
             Me.Close()
         End If
 
