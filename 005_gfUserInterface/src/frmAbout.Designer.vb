@@ -269,7 +269,7 @@ Partial Class frmAbout
         Me.cmdAnother.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.cmdAnother.Location = New System.Drawing.Point(480, 92)
         Me.cmdAnother.Name = "cmdAnother"
-        Me.cmdAnother.Size = New System.Drawing.Size(67, 19)
+        Me.cmdAnother.Size = New System.Drawing.Size(67, 23)
         Me.cmdAnother.TabIndex = 19
         Me.cmdAnother.Text = "Another"
         Me.VisualStyleProvider1.SetVisualStyleSupport(Me.cmdAnother, True)
