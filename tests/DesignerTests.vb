@@ -293,6 +293,27 @@ Public Class DesignerTests
     End Sub
 
     <Fact>
+    Public Sub LogWindow_AnErrorLineOpensAsAnError()
+        Dim oList As ListBox = F.OnGui(Function() CType(DesignerFixture.Find(ui.mainForm, "lstInfo"), ListBox))
+        uiMessenger.RaiseMessage("designer test error", egfMessageCodes.Error_)
+        Assert.True(DesignerFixture.WaitFor(Function() F.OnGui(Function() oList.Items.Cast(Of LogItem)().Any(Function(l) l.Text.Contains("designer test error")))))
+        ' The line is put under the cursor in the step that double-clicks, before another comes in.
+        Dim sHelp As String = F.Modal(Sub()
+                                          Dim iLine As Integer = oList.Items.Cast(Of LogItem)().ToList().FindIndex(Function(l) l.Text.Contains("designer test error"))
+                                          oList.TopIndex = iLine
+                                          Dim oAt As Drawing.Rectangle = oList.GetItemRectangle(iLine)
+                                          Cursor.Position = oList.PointToScreen(New Drawing.Point(oAt.Left + 5, oAt.Top + oAt.Height \ 2))
+                                          DesignerFixture.Raise(oList, "OnDoubleClick", EventArgs.Empty)
+                                      End Sub, Function(oMessage)
+                                                   Dim sText As String = DesignerFixture.Find(oMessage, "lblError").Text & vbLf & DesignerFixture.Find(oMessage, "lblHelp").Text
+                                                   oMessage.Close()
+                                                   Return sText
+                                               End Function)
+        Assert.Contains("designer test error", sHelp)
+        Assert.Contains("This is an error", sHelp)
+    End Sub
+
+    <Fact>
     Public Sub LogWindow_ClickSelectsTheElement_DoubleClickOpensTheMessageWithPreviousAndNext()
         Dim oTrigger As uiElement = F.Element("norrofen/trigger/@guid")
         Dim oList As ListBox = F.OnGui(Function() CType(DesignerFixture.Find(ui.mainForm, "lstInfo"), ListBox))

@@ -112,7 +112,7 @@ Public Class frmError
             lblHelp.Text = ""
 
             Select Case oLogItem.MessageCode
-                Case egfMessageCodes.CriticalError
+                Case egfMessageCodes.Error_, egfMessageCodes.CriticalError
                     lblHelp.Text = "This is an error, please report to Helpdesk@vendor.example"
                     picIcon.Image = imgIcons.Images.Item(icon_critical)
                 Case egfMessageCodes.gfWarning
