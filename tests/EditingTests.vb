@@ -247,12 +247,14 @@ Public Class EditingTests
     End Sub
 
     <Fact>
-    Public Sub PrintPreview_DrawsTheWorkloadOnOnePage()
+    Public Sub PrintPreview_DrawsTheWorkloadOnOnePage_AndLeavesThePrintingToThePrinter()
         Dim oDocument As frmDocServer = F.Document()
         Dim iPages As Integer
+        Dim oPrint As Drawing.Printing.PrintDocument = CType(oDocument.GetType().GetProperty("docPrintServer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oDocument), Drawing.Printing.PrintDocument)
+        Dim oController As Drawing.Printing.PrintController = oPrint.PrintController
         F.OnGui(Sub()
                     oDocument.Activate()
-                    AddHandler CType(oDocument.GetType().GetProperty("docPrintServer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oDocument), Drawing.Printing.PrintDocument).PrintPage, Sub(s, e) iPages += 1
+                    AddHandler oPrint.PrintPage, Sub(s, e) iPages += 1
                 End Sub)
         Dim sPreview As String = F.Modal(Sub() DesignerFixture.Item(ui.mainForm.Menu, "&File", "Print Pre&view ...").PerformClick(),
                                          Function(w)
@@ -262,6 +264,8 @@ Public Class EditingTests
                                          End Function)
         Assert.Equal("PrintPreviewDialog", sPreview)
         Assert.Equal(1, iPages)
+        ' File > Print sends the next job through the controller the preview found.
+        Assert.True(DesignerFixture.WaitFor(Function() oPrint.PrintController Is oController))
     End Sub
 
 End Class

@@ -649,9 +649,13 @@ Public Class frmDocServer
     End Sub
 
     Private Sub mnuPrint_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPrint.Click
+        ' Under Mono the dialog's OK wraps the document's controller, and the preview only installs
+        ' its own where no such wrapper is there: each puts the one it found back.
+        Dim oController As PrintController = docPrintServer.PrintController
         If PrintDialog1.ShowDialog(Me) = DialogResult.OK Then
             PrintDialog1.Document.Print()
         End If
+        docPrintServer.PrintController = oController
     End Sub
 
     Private Sub docPrintServer_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles docPrintServer.PrintPage
@@ -661,9 +665,11 @@ Public Class frmDocServer
     End Sub
 
     Private Sub mnuPrintPreview_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPrintPreview.Click
+        Dim oController As PrintController = docPrintServer.PrintController
         If PrintPreviewDialog1.ShowDialog(Me) = DialogResult.OK Then
             PrintDialog1.Document.Print()
         End If
+        docPrintServer.PrintController = oController
     End Sub
 
     Private Sub mnuPageSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPageSettings.Click
