@@ -293,6 +293,18 @@ Public Class DesignerTests
     End Sub
 
     <Fact>
+    Public Sub Toolbar_ShowsTheZoomBox_ItsValueZoomsTheCanvas()
+        Dim oZoom As NumericUpDown = F.OnGui(Function()
+                                                 F.Document().Activate()
+                                                 Return CType(DesignerFixture.Find(DesignerFixture.Find(ui.mainForm, "panTools"), "nudZoom"), NumericUpDown)
+                                             End Function)
+        Assert.True(F.OnGui(Function() oZoom.Visible))
+        F.OnGui(Sub() oZoom.Value = 150)
+        Assert.Equal(1.5F, F.OnGui(Function() F.Document().moDrawOptions.ScaleFactor), 3)
+        F.OnGui(Sub() oZoom.Value = 100)
+    End Sub
+
+    <Fact>
     Public Sub LogWindow_AnErrorLineOpensAsAnError()
         Dim oList As ListBox = F.OnGui(Function() CType(DesignerFixture.Find(ui.mainForm, "lstInfo"), ListBox))
         uiMessenger.RaiseMessage("designer test error", egfMessageCodes.Error_)

@@ -39,7 +39,8 @@ Public Class RebarWrapper
     ''' <summary>
     ''' Bands go left to right; one with NewRow starts a new row, and one that does not fit the
     ''' width goes to the next row. A band is MinWidth or IdealWidth wide, whichever is more, plus its
-    ''' header; its child gets the rest, at the child's own height (up to MaxHeight when that is set).
+    ''' header; its child gets the rest, at the child's own height (up to MaxHeight when that is set),
+    ''' and is shown, as the real rebar shows it.
     ''' </summary>
     Protected Overrides Sub OnLayout(ByVal levent As LayoutEventArgs)
         MyBase.OnLayout(levent)
@@ -59,6 +60,7 @@ Public Class RebarWrapper
             oBand.Bounds = New Rectangle(x, y, nWidth, nHeight)
             If Not oBand.Child Is Nothing Then
                 oBand.Child.Bounds = New Rectangle(x + HeaderWidth(oBand), y, nWidth - HeaderWidth(oBand), nHeight)
+                oBand.Child.Visible = True
             End If
             nRow = Math.Max(nRow, nHeight)
             x += nWidth + 4
