@@ -122,9 +122,11 @@ Namespace Global.AxSHDocVw
                 oName.AutoEllipsis = True
                 oName.SetBounds(4, y + 4, 140, 18)
                 moView.Controls.Add(oName)
+                ' Each row is given the size it wraps to: Mono's AutoSize keeps a wrapped row one line high.
+                oRow.Size = oRow.GetPreferredSize(New Size(nWidth, 0))
                 oRow.Location = New Point(150, y)
                 moView.Controls.Add(oRow)
-                y += oRow.GetPreferredSize(New Size(nWidth, 0)).Height + 4
+                y += oRow.Height + 4
             Next
             moView.ResumeLayout()
         End Sub
@@ -139,8 +141,6 @@ Namespace Global.AxSHDocVw
 
         Private Function NewRow(ByVal nWidth As Integer) As FlowLayoutPanel
             Dim oRow As New FlowLayoutPanel
-            oRow.AutoSize = True
-            oRow.AutoSizeMode = AutoSizeMode.GrowAndShrink
             oRow.MaximumSize = New Size(nWidth, 0)
             Return oRow
         End Function
