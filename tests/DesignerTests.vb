@@ -293,6 +293,24 @@ Public Class DesignerTests
     End Sub
 
     <Fact>
+    Public Sub ShowEventHandlers_CheckMarkFollowsTheDrawingBetweenDocuments_ItsClickTogglesIt()
+        Dim bDrawn As Boolean = Not ui.draw_eventhandlers
+        Dim oOther As New WeifenLuo.WinFormsUI.DockContent With {.Text = "Other", .ShowHint = WeifenLuo.WinFormsUI.DockState.Document}
+        ' Drawn as another document's click, or the settings read at start, left it.
+        F.OnGui(Sub()
+                    oOther.Show(DesignerFixture.Docking(ui.mainForm, "dckPanel"))
+                    ui.draw_eventhandlers = bDrawn
+                    F.Document().Activate()
+                End Sub)
+        Dim oItem As MenuItem = F.OnGui(Function() DesignerFixture.Item(ui.mainForm.Menu, "&View", "&Show Event Handlers"))
+        Assert.Equal(bDrawn, F.OnGui(Function() oItem.Checked))
+        F.OnGui(Sub() oItem.PerformClick())
+        Assert.Equal(Not bDrawn, ui.draw_eventhandlers)
+        Assert.Equal(Not bDrawn, F.OnGui(Function() oItem.Checked))
+        F.OnGui(Sub() oOther.Close())
+    End Sub
+
+    <Fact>
     Public Sub Toolbar_ShowsTheZoomBox_ItsValueZoomsTheCanvas()
         Dim oZoom As NumericUpDown = F.OnGui(Function()
                                                  F.Document().Activate()

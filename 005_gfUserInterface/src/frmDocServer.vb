@@ -348,9 +348,10 @@ Public Class frmDocServer
     Private Sub mnuShowEventHandlers_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuShowEventHandlers.Click
         Try
 
-            ' Toggles the check mark; the setting is global and not held per document.
-            mnuShowEventHandlers.Checked = mnuShowEventHandlers.Checked = False
-            ui.draw_eventhandlers = mnuShowEventHandlers.Checked
+            ' Toggles the drawing; the setting is global and not held per document, so each
+            ' document's check mark is set from it as the document's menu is shown.
+            ui.draw_eventhandlers = Not ui.draw_eventhandlers
+            mnuShowEventHandlers.Checked = ui.draw_eventhandlers
             panFlowchart.Invalidate()
 
         Catch ex As Exception
@@ -459,6 +460,7 @@ Public Class frmDocServer
     Private Sub ShowMenuOptions()
         mnuServer.Enabled = True
         mnuTask.Enabled = True
+        mnuShowEventHandlers.Checked = ui.draw_eventhandlers
 
         If TypeOf moCurrSelected Is uiTool Then
             ' The Tool menu is enabled only when a tool is selected.
