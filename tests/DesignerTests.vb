@@ -337,6 +337,23 @@ Public Class DesignerTests
     End Sub
 
     <Fact>
+    Public Sub Reconnect_OfTheRunningEmbeddedServer_StopStopsItsTasks()
+        Dim sOut As String = Path.Combine(Path.GetTempPath(), "designer-test.txt")
+        F.OnGui(Sub()
+                    F.Document().Activate()
+                    DesignerFixture.Item(ui.mainForm.Menu, "Server", "Re&connect").PerformClick()
+                End Sub)
+        Assert.True(DesignerFixture.WaitFor(Function() F.OnGui(Function() F.Server.IsConnectionValid AndAlso F.Server.IsRunning)))
+        F.OnGui(Sub() DesignerFixture.Item(ui.mainForm.Menu, "Server", "S&top").PerformClick())
+        Assert.True(DesignerFixture.WaitFor(Function() F.OnGui(Function() Not F.Server.IsRunning)))
+        Dim iLines As Integer = File.ReadAllLines(sOut).Length
+        Thread.Sleep(2500)
+        Assert.Equal(iLines, File.ReadAllLines(sOut).Length)
+        F.OnGui(Sub() DesignerFixture.Item(ui.mainForm.Menu, "Server", "&Start").PerformClick())
+        Assert.True(DesignerFixture.WaitFor(Function() F.OnGui(Function() F.Server.IsRunning)))
+    End Sub
+
+    <Fact>
     Public Sub LogWindow_AnErrorLineOpensAsAnError()
         Dim oList As ListBox = F.OnGui(Function() CType(DesignerFixture.Find(ui.mainForm, "lstInfo"), ListBox))
         uiMessenger.RaiseMessage("designer test error", egfMessageCodes.Error_)

@@ -215,9 +215,11 @@ Public NotInheritable Class uiServer
             ' The connection monitor gives up after ten 2-second polls.
             mdConnectionTimesOut = Now.AddSeconds(20)
 
-            ' A new engine object replaces the old one on every Connect. Because the field is
-            ' WithEvents, its Disconnected event is rewired to moRemoteServer_Disconnected.
-            moRemoteServer = New remoteNORROFENEngine(mbLocalServer, Name, meConnectionProtocol)
+            ' A new engine object replaces the old one on every Connect, except an embedded engine,
+            ' which runs in this process: Reconnect keeps the one already made, as a second would
+            ' leave the first running. Because the field is WithEvents, its Disconnected event is
+            ' rewired to moRemoteServer_Disconnected.
+            If Not mbLocalServer OrElse moRemoteServer Is Nothing Then moRemoteServer = New remoteNORROFENEngine(mbLocalServer, Name, meConnectionProtocol)
             moDelegate = AddressOf Me.Connect_async
             ' The call returns at once. Connect_async runs on a thread-pool thread, and
             ' Connect_async_callback runs on that same thread when it ends, so True here only
