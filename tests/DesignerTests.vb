@@ -323,20 +323,6 @@ Public Class DesignerTests
     End Sub
 
     <Fact>
-    Public Sub ToolProperties_TheWhenDayRowShowsTheWeekend()
-        Dim oTrigger As uiElement = F.Element("norrofen/trigger/@guid")
-        Dim sShown As String = F.Modal(Sub() ui.ShowProperties(oTrigger),
-                                       Function(oDialog)
-                                           Application.DoEvents()
-                                           Dim oView As Control = oDialog.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().Single().Controls(0)
-                                           Dim oSunday As CheckBox = oView.Controls.OfType(Of FlowLayoutPanel)().SelectMany(Function(r) r.Controls.OfType(Of CheckBox)()).Single(Function(c) c.Text = "Sunday")
-                                           oDialog.Close()
-                                           Return CStr(oSunday.Bottom <= oSunday.Parent.Height)
-                                       End Function)
-        Assert.Equal("True", sShown)
-    End Sub
-
-    <Fact>
     Public Sub Reconnect_OfTheRunningEmbeddedServer_StopStopsItsTasks()
         Dim sOut As String = Path.Combine(Path.GetTempPath(), "designer-test.txt")
         F.OnGui(Sub()

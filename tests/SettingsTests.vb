@@ -118,9 +118,12 @@ Public Class SettingsTests
         Field(oDialog, "timehours|0|client-WHEN|UP").value = "9"
         Field(oDialog, "timemins|0|client-WHEN|UP").value = "30"
         Field(oDialog, "day|0|client-WHEN|UP", "mon").checked = True
-        Field(oDialog, "day|0|client-WHEN|UP", "wed").checked = True
+        Field(oDialog, "day|0|client-WHEN|UP", "sun").checked = True
+        ' Saturday and Sunday wrap onto a second line of the day row, which grows for them.
+        Dim oSunday As CheckBox = oDialog.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().Single().Controls(0).Controls.OfType(Of FlowLayoutPanel)().SelectMany(Function(r) r.Controls.OfType(Of CheckBox)()).Single(Function(c) c.Text = "Sunday")
+        Assert.True(oSunday.Bottom <= oSunday.Parent.Height)
         Click(oDialog, "cmdApply")
-        Assert.Equal("AT 9:30 mon,wed", moTask.Trigger("schedule"))
+        Assert.Equal("AT 9:30 mon,sun", moTask.Trigger("schedule"))
 
         Field(oDialog, "type|0|client-WHEN|UP", "EVERY").checked = True
         Field(oDialog, "interval|0|client-WHEN|UP").value = "5"
