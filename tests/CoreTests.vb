@@ -201,10 +201,7 @@ Public Class CoreTests
         Dim oTrigger As gfTrigger = oManager.CreateTrigger("dummy_trigger")
         oTrigger.Initialise(oDoc.DocumentElement, Now, oManager, New gfTaskManager)
         oTrigger.StartThread()
-        Dim dEnd As Date = Now.AddSeconds(15)
-        Do While count_line.Texts.Count < 2 AndAlso Now < dEnd
-            Threading.Thread.Sleep(100)
-        Loop
+        DesignerFixture.WaitFor(Function() count_line.Texts.Count >= 2)
         oTrigger.RequestStop()
         Assert.Equal(New Object() {"first", "after 1"}, count_line.Texts.ToArray())
     End Sub
