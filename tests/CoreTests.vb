@@ -66,9 +66,12 @@ Public Class CoreTests
         Assert.InRange(oWatch.Elapsed.TotalSeconds, 0, 5)
     End Sub
 
-    <Fact>
-    Public Sub Startup_RunsOnceWhenTheTasksStart()
-        Run(Task("STARTUP", msOut, "once"))
+    ' AT with no day that it knows has no run due either, once the first start has run it.
+    <Theory>
+    <InlineData("STARTUP")>
+    <InlineData("AT 09:00 thu")>
+    Public Sub Startup_RunsOnceWhenTheTasksStart(ByVal sSchedule As String)
+        Run(Task(sSchedule, msOut, "once"))
         WaitForLines(1)
         Threading.Thread.Sleep(2000)
         Assert.Equal({"once"}, File.ReadAllLines(msOut))

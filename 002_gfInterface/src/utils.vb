@@ -355,9 +355,10 @@ Public Class Utils
                 ' "thur".
                 If sDays.Length = 0 Then sDays = "Mon,Tue,Wed,Thur,Fri,Sat,Sun"
                 sActionOnDays = sDays.Split(",")
-                ' GetNextRunDate returns Nothing when no day matches within its window.
-                ' CType(Nothing, Date) then gives Date.MinValue, the same value as null_datetime.
+                ' GetNextRunDate returns Nothing when no day matches within its window, and
+                ' CType(Nothing, Date) gives null_datetime: then no run is due.
                 dNextRun = CType(GetNextRunDate(dLastRun, sTime, sActionOnDays), Date)
+                If dNextRun = null_datetime Then dNextRun = Date.MaxValue
 
             Case "NEVER"
                 dNow = Now
