@@ -62,6 +62,10 @@ Public Class DesignerFixture
         End If
         Dim dUntil As Date = Now.AddSeconds(30)
         While Not moThread.Join(500) AndAlso Now < dUntil
+            ' Mono may handle the main window's destruction before the quit message that the window
+            ' posts as it goes, and then drops that message, so its loop waits on with no window:
+            ' the main window closed and let go of counts as the exit.
+            If ui.mainForm IsNot Nothing AndAlso ui.mainForm.IsDisposed AndAlso dUntil > Now.AddSeconds(5) Then dUntil = Now.AddSeconds(5)
             Try
                 OnGui(Sub()
                           For Each oWindow As Form In New ArrayList(Application.OpenForms)
@@ -71,7 +75,7 @@ Public Class DesignerFixture
             Catch ex As Exception
             End Try
         End While
-        Dim bExited As Boolean = Not moThread.IsAlive
+        Dim bExited As Boolean = Not moThread.IsAlive OrElse (ui.mainForm IsNot Nothing AndAlso ui.mainForm.IsDisposed)
         If ui.ServerManager IsNot Nothing Then ui.ServerManager.UnregisterRemotingEventsChannels()
         ' The designer keeps its windows, managers and its messenger's listeners in shared fields:
         ' they are cleared for a designer started next in this process.
