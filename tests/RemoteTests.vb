@@ -214,6 +214,9 @@ Public Class RemoteTests
         Try
             Dim oServer As uiServer = Connect("localhost")
             Command(oServer, "Start")
+            ' The engine refuses to start: the designer says so, for a restart too.
+            Command(oServer, "Restart")
+            Assert.True(DesignerFixture.WaitFor(Function() Log("Could not start server").Length > 0 AndAlso Log("Could not restart server").Length > 0))
             Dim oDialog As Form = Properties(oServer)
             Assert.Equal("Unregistered", F.OnGui(Function() DesignerFixture.Find(oDialog, "txtStatus").Text))
             Assert.True(F.OnGui(Function() DesignerFixture.Find(oDialog, "txtReleaseCode").Visible))

@@ -84,14 +84,14 @@ Friend Class remoteNORROFENEngine
 	End Sub
 
 	''' <summary>
-	''' Returns only whether the call completed within 15 seconds. EndInvoke is never called, so the
-	''' engine's own Boolean result is discarded.
+	''' Returns the engine's own result, or False when the call does not complete within 15
+	''' seconds; EndInvoke passes on an exception the call threw.
 	''' </summary>
 	Public Function StartServer() As Boolean Implements gfInterface.gfComInterface.igfServerInterface.StartServer
 		Dim oRemoteCall As New delgtRemoteCall_ret_bool(AddressOf StartServer_async)
 		Dim oAsyncResult As System.IAsyncResult = oRemoteCall.BeginInvoke(Nothing, Nothing)
 
-		Return WaitForRemoteCallToComplete(oAsyncResult)
+		If WaitForRemoteCallToComplete(oAsyncResult) Then Return oRemoteCall.EndInvoke(oAsyncResult)
 	End Function
 	Private Function StartServer_async() As Boolean
 		ui.SetThreadName("Starting")
@@ -99,14 +99,13 @@ Friend Class remoteNORROFENEngine
 	End Function
 
 	''' <summary>
-	''' As with StartServer, True means the call completed in time, not that the engine reported
-	''' success.
+	''' As with StartServer, the engine's own result, or False on a timeout.
 	''' </summary>
 	Public Function StopServer() As Boolean Implements gfInterface.gfComInterface.igfServerInterface.StopServer
 		Dim oRemoteCall As New delgtRemoteCall_ret_bool(AddressOf StopServer_async)
 		Dim oAsyncResult As System.IAsyncResult = oRemoteCall.BeginInvoke(Nothing, Nothing)
 
-		Return WaitForRemoteCallToComplete(oAsyncResult)
+		If WaitForRemoteCallToComplete(oAsyncResult) Then Return oRemoteCall.EndInvoke(oAsyncResult)
 	End Function
 	Private Function StopServer_async() As Boolean
 		ui.SetThreadName("Stopping")
@@ -114,14 +113,13 @@ Friend Class remoteNORROFENEngine
 	End Function
 
 	''' <summary>
-	''' As with StartServer, True means the call completed in time, not that the engine reported
-	''' success.
+	''' As with StartServer, the engine's own result, or False on a timeout.
 	''' </summary>
 	Public Function RestartServer() As Boolean Implements gfInterface.gfComInterface.igfServerInterface.RestartServer
 		Dim oRemoteCall As New delgtRemoteCall_ret_bool(AddressOf RestartServer_async)
 		Dim oAsyncResult As System.IAsyncResult = oRemoteCall.BeginInvoke(Nothing, Nothing)
 		' Wait up to 15 seconds for the call to come back...
-		Return WaitForRemoteCallToComplete(oAsyncResult)
+		If WaitForRemoteCallToComplete(oAsyncResult) Then Return oRemoteCall.EndInvoke(oAsyncResult)
 	End Function
 	Private Function RestartServer_async() As Boolean
 		ui.SetThreadName("Restarting")
