@@ -327,6 +327,19 @@ Public Class DesignerTests
     End Sub
 
     <Fact>
+    Public Sub Canvas_TextDraggedOver_IsRefusedWithoutAWarning()
+        Dim oList As ListBox = F.OnGui(Function() CType(DesignerFixture.Find(ui.mainForm, "lstInfo"), ListBox))
+        Dim oDrag As New DragEventArgs(New DataObject(DataFormats.Text, "not a tool"), 0, 0, 0, DragDropEffects.All, DragDropEffects.All)
+        F.OnGui(Sub()
+                    DesignerFixture.Raise(DesignerFixture.Find(F.Document(), "panFlowchart"), "OnDragOver", oDrag)
+                    uiMessenger.RaiseMessage("designer test drag over", egfMessageCodes.Information)
+                End Sub)
+        Assert.True(DesignerFixture.WaitFor(Function() F.OnGui(Function() oList.Items.Cast(Of LogItem)().Any(Function(l) l.Text.Contains("designer test drag over")))))
+        Assert.Equal(DragDropEffects.None, oDrag.Effect)
+        Assert.False(F.OnGui(Function() oList.Items.Cast(Of LogItem)().Any(Function(l) l.Text.Contains("DragOver"))))
+    End Sub
+
+    <Fact>
     Public Sub Reconnect_OfTheRunningEmbeddedServer_StopStopsItsTasks()
         Dim sOut As String = Path.Combine(Path.GetTempPath(), "designer-test.txt")
         F.OnGui(Sub()

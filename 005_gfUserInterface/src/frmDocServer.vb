@@ -157,7 +157,8 @@ Public Class frmDocServer
             ' allows it.
             e.Effect = DragDropEffects.None
 
-            If oData.ObjectReference Is Nothing = False AndAlso TypeOf oData.ObjectReference Is uiPlugInClass Then
+            ' Data that is not a toolbox item (a file or text) has no ToolBoxEventArgs.
+            If Not oData Is Nothing AndAlso oData.ObjectReference Is Nothing = False AndAlso TypeOf oData.ObjectReference Is uiPlugInClass Then
                 oPlugIn = oData.ObjectReference
 
                 oGraphicObject = HighlightMouseHover(oClientPoint.X, oClientPoint.Y)
