@@ -327,6 +327,17 @@ Public Class DesignerTests
     End Sub
 
     <Fact>
+    Public Sub EmailWorkload_MailsTheWorkloadAsItIs()
+        F.OnGui(Sub()
+                    F.Document().Activate()
+                    DesignerFixture.Item(ui.mainForm.Menu, "&Help", "Email &Workload to Support").PerformClick()
+                End Sub)
+        Assert.True(DesignerFixture.WaitFor(Function() File.Exists(F.Opened) AndAlso File.ReadAllText(F.Opened).Contains("Mailto:support@")))
+        Dim sMail As String = File.ReadAllLines(F.Opened).Last(Function(s) s.StartsWith("Mailto:support@"))
+        Assert.EndsWith("DesignerTest:" & F.OnGui(Function() F.Server.getXML()), Uri.UnescapeDataString(sMail))
+    End Sub
+
+    <Fact>
     Public Sub Canvas_TextDraggedOver_IsRefusedWithoutAWarning()
         Dim oList As ListBox = F.OnGui(Function() CType(DesignerFixture.Find(ui.mainForm, "lstInfo"), ListBox))
         Dim oDrag As New DragEventArgs(New DataObject(DataFormats.Text, "not a tool"), 0, 0, 0, DragDropEffects.All, DragDropEffects.All)

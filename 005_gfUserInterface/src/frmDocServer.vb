@@ -638,8 +638,8 @@ Public Class frmDocServer
         Try
             Dim xml As String = moServer.getXML()
 
-            'Encode the xml to be suitable for emails 
-            xml = System.Web.HttpUtility.UrlEncode(xml)
+            'Encode the xml to be suitable for emails: spaces as %20, as mail clients keep a + as it is
+            xml = System.Web.HttpUtility.UrlEncode(xml).Replace("+", "%20")
 
             ' The encoded workload is on the clipboard before the mail client is started, so it
             ' stays there even if starting the mail client throws.
