@@ -432,8 +432,8 @@ Public Class uiServerPlugins
     End Function
 
     Private Function xmlSafe(ByVal sString As String) As String
-        ' Only < and > are replaced. Ampersands and quotes pass through unchanged.
-        Return sString.Replace("<", "&lt;").Replace(">", "&gt;")
+        ' Ampersands first, so the entities written after them are not escaped again.
+        Return sString.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace(vbDblQuote, "&quot;")
     End Function
 
 End Class
