@@ -105,13 +105,14 @@ End Function
                             ByVal sBody As String, _
                             Optional ByVal sAttachment As String = Nothing)
 
-    ' The shell opens the mailto URL with the default mail client. Parts are joined unencoded,
-    ' and when no attachment is given the URL ends in an empty attachment=.
+    ' The shell opens the mailto URL with the default mail client. The parts are URL-encoded
+    ' (spaces as %20, which mail clients read as spaces), and when no attachment is given the
+    ' URL ends in an empty attachment=.
     System.Diagnostics.Process.Start( _
                      "Mailto:" & sToAddress _
-                     & "?subject=" & sSubject _
-                     & "&body=" & sBody _
-                     & "&attachment=" & sAttachment)
+                     & "?subject=" & System.Web.HttpUtility.UrlEncode(sSubject).Replace("+", "%20") _
+                     & "&body=" & System.Web.HttpUtility.UrlEncode(sBody).Replace("+", "%20") _
+                     & "&attachment=" & System.Web.HttpUtility.UrlEncode(If(sAttachment, "")).Replace("+", "%20"))
 
 End Sub
 
