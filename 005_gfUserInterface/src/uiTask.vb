@@ -277,14 +277,18 @@ Public NotInheritable Class uiTask
         Dim oHovered As uiElement = Nothing
 
         Me.Paint(oCanvas, rectClip, oSelected, oHovered)
+        oCanvas.Dispose()
         IO.Directory.CreateDirectory(sFilePath)
-        ' Spaces become underscores and slashes and colons become hyphens, so the label forms a
-        ' single file name inside sFilePath.
-        Dim sFileName As String = IO.Path.Combine(sFilePath, Label.Replace(" ", "_").Replace("\", "-").Replace("/", "-").Replace(":", "-"))
-        oBitmap.Save(sFileName & "_large.png", Imaging.ImageFormat.Png)
-        ' The same bitmap is written under two names.
-        oBitmap.Save(sFileName & ".png", Imaging.ImageFormat.Png)
-        oBitmap.Dispose()
+        ' Spaces become underscores, and slashes, colons and every other character that a file
+        ' name may not hold become hyphens, so the label forms a single file name inside sFilePath.
+        Dim sFileName As String = IO.Path.Combine(sFilePath, String.Join("-", Label.Replace(" ", "_").Replace("\", "-").Replace("/", "-").Replace(":", "-").Split(IO.Path.GetInvalidFileNameChars())))
+        Try
+            oBitmap.Save(sFileName & "_large.png", Imaging.ImageFormat.Png)
+            ' The same bitmap is written under two names.
+            oBitmap.Save(sFileName & ".png", Imaging.ImageFormat.Png)
+        Finally
+            oBitmap.Dispose()
+        End Try
     End Sub
 
 
