@@ -687,6 +687,7 @@ Public NotInheritable Class uiAction
 			Else
 				ParentEventHandler.ReplaceAction(Me, oFragment.DocumentElement.FirstChild)
 			End If
+			Return True
 		End If
 	End Function
 

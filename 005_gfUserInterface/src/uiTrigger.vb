@@ -110,6 +110,7 @@ Public NotInheritable Class uiTrigger
             Else
                 ParentServer.ReplaceTrigger(Me, oFragment.DocumentElement.FirstChild)
             End If
+            Return True
         End If
 
     End Function
