@@ -599,7 +599,7 @@ Public MustInherit Class uiTool
     Public Overrides Function CalculatePositions(ByVal ptOffset As System.Drawing.Point) As System.Drawing.RectangleF
         Dim oColours As gfThemes.gfTheme = ui.CurrentTheme
 
-        Dim sizeTool As SizeF = oColours.getToolTouchRect(moPlugIn.Image)
+        Dim sizeTool As SizeF = oColours.getToolTouchRect(If(moPlugIn Is Nothing, ui.ToolIcon_Missing, moPlugIn.Image))
         mrectfElement = New RectangleF(ptOffset.X, ptOffset.Y, sizeTool.Width, sizeTool.Height)
 
         ' Event handlers are laid out one spacing to the right of the tool, stacked downwards.
