@@ -130,6 +130,9 @@ Public Class ExtendedErrorHandler
             ' Failures are shown, not thrown, so callers go on to open or send the file even
             ' if it wasn't written.
             MsgBoxWithEventLog("Could not generate an error report.", "Error Report", ex)
+        Finally
+            ' Lets go of the file also where a write failed (Close above has then not run).
+            If Not sw Is Nothing Then sw.Dispose()
         End Try
 
 

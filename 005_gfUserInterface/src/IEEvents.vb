@@ -130,13 +130,13 @@ Public Class IEEvents2
 
 
     ''' <summary>
-    ''' Only titles whose first character is % are decoded and raised as FormFeedBack. Text(0)
-    ''' needs at least one character.
+    ''' Only titles whose first character is % are decoded and raised as FormFeedBack; an empty
+    ''' title is not one.
     ''' </summary>
     Sub TitleChange(ByVal Text As String) Implements SHDocVw.DWebBrowserEvents2.TitleChange
 
         'Handle server-server title text messages
-        If Text(0) = "%" Then
+        If Left(Text, 1) = "%" Then
             RaiseEvent FormFeedBack(ClientSettingsHandler.DecodeFormSubmitLine(Text))
         End If
     End Sub

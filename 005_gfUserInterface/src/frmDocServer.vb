@@ -618,6 +618,8 @@ Public Class frmDocServer
     End Sub
 
     Private Sub CloseServerDoc()
+        ' The global messenger outlives this window: its handlers are let go of as it closes.
+        moMessenger = Nothing
         moServer.ExcludeServer()
         ui.mainForm.updateToolbarFromMenu()
     End Sub

@@ -221,6 +221,7 @@ Public Class frmError
             Me.Cursor = Cursors.Default
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             MsgBoxWithEventLog("Could not view error - check notepad is installed.", "Error Report", ex)
         End Try
 

@@ -490,6 +490,9 @@ Public Class frmMain
                 bFirst = False
             Else
                 oTo.Show(oFirstPane, dAlignment, nPortion)
+                ' Each split takes a share of what is left of the first pane, so all get the same.
+                nIndex += 1
+                nPortion = 1 / (dckPanel.Documents.Length - nIndex)
             End If
         Next
     End Sub

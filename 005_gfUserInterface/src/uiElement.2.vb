@@ -155,7 +155,7 @@ Public MustInherit Class uiElement
             xmlWriter.WriteStartElement("norrofen_fragment")
             WriteAttributeIfNotNull(xmlWriter, "created_on", Environment.MachineName)
             WriteAttributeIfNotNull(xmlWriter, "created_by", Environment.UserName)
-            WriteAttributeIfNotNull(xmlWriter, "created_date", Now.ToString("dd-MMM-yy_hh:mm:ss"))
+            WriteAttributeIfNotNull(xmlWriter, "created_date", Now.ToString("dd-MMM-yy_HH:mm:ss"))
             ' ParentTask must be set, otherwise this line throws and no fragment is produced.
             WriteAttributeIfNotNull(xmlWriter, "parent_task", Me.ParentTask.Label)
             WriteAttributeIfNotNull(xmlWriter, "type", Me.TypeName)
@@ -465,10 +465,9 @@ Public MustInherit Class uiElement
     Public Overridable Sub Paint(ByRef oCanvas As System.Drawing.Graphics, ByRef rectClip As System.Drawing.Rectangle, ByRef oSelected As uiElement, ByRef oHovered As uiElement)
         PaintElementContainer(oCanvas, rectClip, oSelected, oHovered)
         PaintChildContainer(oCanvas, rectClip, oSelected, oHovered)
-        ' Here, unlike PaintBackground, child backgrounds are painted before the element
-        ' background.
-        PaintChildBackground(oCanvas, rectClip, oSelected, oHovered)
+        ' As in PaintBackground, the element background is painted before the child backgrounds.
         PaintElementBackground(oCanvas, rectClip, oSelected, oHovered)
+        PaintChildBackground(oCanvas, rectClip, oSelected, oHovered)
         PaintChildForeground(oCanvas, rectClip, oSelected, oHovered)
         PaintElementForeground(oCanvas, rectClip, oSelected, oHovered)
     End Sub

@@ -186,6 +186,8 @@ Public Class uiMenuItem
         ' Drawing at 19x19 into the 18x18 bitmap pushes the last scaled row and column past the
         ' edge.
         g.DrawImage(ImageBMP, 0, 0, DrawImage.Width + 1, DrawImage.Height + 1)
+        g.Dispose()
+        ImageBMP.Dispose()
         img = DrawImage
 
         If (e.State And DrawItemState.Selected) = DrawItemState.Selected And Not (e.State And DrawItemState.Disabled) = DrawItemState.Disabled Then
@@ -204,6 +206,7 @@ Public Class uiMenuItem
             ' Exit Sub skips the caption.
             If oMenu.Text = "-" Then
                 e.Graphics.DrawLine(SystemPens.ControlDark, 30, e.Bounds.Top + 1, e.Bounds.Right, e.Bounds.Top + 1)
+                DrawImage.Dispose()
                 Exit Sub
             ElseIf (e.State And DrawItemState.Disabled) <> DrawItemState.Disabled Then
                 e.Graphics.DrawImage(img, e.Bounds.Left + 3, e.Bounds.Top + 3)
@@ -225,6 +228,7 @@ Public Class uiMenuItem
             ' This is a enabled menu item
             e.Graphics.DrawString(sText(0), SystemInformation.MenuFont, SystemBrushes.ControlText, rectText, sfMenuItem)
         End If
+        DrawImage.Dispose()
 
     End Sub
 

@@ -36,6 +36,8 @@ Public Class uiServerPlugins
                         oPluginList = mhtActions
                     Case "trigger"
                         oPluginList = mhtTriggers
+                    Case Else
+                        Continue For
                 End Select
 
                 'If the plugin doesn't exist in the correct list, create it
