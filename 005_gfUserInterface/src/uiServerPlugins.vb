@@ -410,21 +410,21 @@ Public Class uiServerPlugins
                     ' elements follow it as siblings inside the group, not as its children.
                     oWriter.WriteLine("<tool name=""" & oPlugInClass.Name & """ pretty_name=""" & gfInterface.Utils.TidyString(oPlugInClass.Name) & """ type=""" & _
                                         IIf(oPlugInClass.IsAction, "action", "trigger") & _
-                                        """ description=""" & oPlugInClass.Description & _
+                                        """ description=""" & xmlSafe(oPlugInClass.Description) & _
                                         """ />")
                     For Each par As uiParameterClass In oPlugInClass.Parameters
-                        ' Only the parameter description goes through xmlSafe. Other text is
-                        ' written as given.
+                        ' The descriptions go through xmlSafe. Other text is written as
+                        ' given.
                         oWriter.WriteLine("<param name=""" & par.Name & """ pretty_name=""" & gfInterface.Utils.TidyString(par.Name) & """ description=""" & xmlSafe(par.Description) & _
                                             """ default_value=""" & par.DefaultValue & """ units=""" & par.Units & """ />")
                     Next
                     For Each oEvent As uiEventClass In oPlugInClass.Events
-                        oWriter.WriteLine("<event name=""" & oEvent.Name & """ pretty_name=""" & gfInterface.Utils.TidyString(oEvent.Name) & """ description=""" & oEvent.Description & _
+                        oWriter.WriteLine("<event name=""" & oEvent.Name & """ pretty_name=""" & gfInterface.Utils.TidyString(oEvent.Name) & """ description=""" & xmlSafe(oEvent.Description) & _
                                                 """ multiple_choice=""" & IIf(oEvent.AllowMultiple, "yes", "no") & """ exception_handler=""" & _
                                                 IIf(oEvent.IsException, "yes", "no") & """ />")
                     Next
                     For Each oValue As uiValueClass In oPlugInClass.Values
-                        oWriter.WriteLine("<value name=""" & oValue.Name & """ description=""" & oValue.Description & _
+                        oWriter.WriteLine("<value name=""" & oValue.Name & """ description=""" & xmlSafe(oValue.Description) & _
                                                 """ />")
                     Next
                 End If
