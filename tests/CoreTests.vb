@@ -86,6 +86,10 @@ Public Class CoreTests
         Assert.Single(Directory.GetFiles(msBin, msServer & "-workload.xml.backup*"))
         Assert.Contains(">second<", File.ReadAllText(Path.Combine(msBin, msServer & "-workload.xml")))
         Assert.Equal({"first", "second"}, WaitForLines(2))
+        ' XML that cannot be read leaves the server running with its workload.
+        Assert.ThrowsAny(Of XmlException)(Function() moTM.UpdateWorkloadXML("<norrofen>"))
+        Assert.Equal(eServerStatus.Running, moTM.GetStatus())
+        Assert.Contains(">second<", moTM.GetWorkloadXML())
     End Sub
 
     Private Class TestClient

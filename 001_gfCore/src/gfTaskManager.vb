@@ -147,12 +147,15 @@ Public Class gfTaskManager
 
         ePrevStatus = muStatus
 
+        ' Read first: XML that cannot be read leaves the server and its workload as they were.
+        Dim oNewWorkloadXML As New XmlDocument
+        oNewWorkloadXML.LoadXml(sXML)
+
         If muStatus = eServerStatus.running Then
             If Not StopServer() Then Return False
         End If
 
-        moWorkloadXML = New XmlDocument
-        moWorkloadXML.LoadXml(sXML)
+        moWorkloadXML = oNewWorkloadXML
 
         BackupAndSaveWorkflow(mbAutoStart)
 
