@@ -92,6 +92,15 @@ Public Class CoreTests
         Assert.Contains(">second<", moTM.GetWorkloadXML())
     End Sub
 
+    <Fact>
+    Public Sub StartServer_ATaskThatCannotBeMade_LeavesTheServerStopped()
+        File.WriteAllText(Path.Combine(msBin, msServer & "-workload.xml"), "<norrofen>" & Task("EVERY 1h", msOut, "run") & "<trigger name=""no_such_trigger""/></norrofen>")
+        moTM = New gfTaskManager
+        moTM.Start(msServer)
+        Assert.False(moTM.StartServer())
+        Assert.Equal(eServerStatus.Stopped, moTM.GetStatus())
+    End Sub
+
     Private Class TestClient
         Implements gfComInterface.IClient
         Public Codes As New ArrayList

@@ -235,8 +235,10 @@ Public Class gfTaskManager
             Me.Raise_Message("Server " & msServerName & " starting tasks.", egfMessageCodes.Information)
             If CreateTaskList() Then
                 bOK = StartTaskList()
-                Me.Raise_Message("Server " & msServerName & " tasks started OK.", egfMessageCodes.Server_started_message)
+                If bOK Then Me.Raise_Message("Server " & msServerName & " tasks started OK.", egfMessageCodes.Server_started_message)
             End If
+            ' Tasks that could not all be made or started are let go: the server is stopped.
+            If Not bOK Then RequestStop()
         End If
 
         Return bOK

@@ -269,8 +269,8 @@ Public MustInherit Class gfTrigger
         '   In this class called by the scheduler
         mbStopRequested = True
         ' Only a sleeping thread is woken (a background thread's state also carries Background).
-        ' A thread inside OnTimer sees the flag after the job returns.
-        If (moThread.ThreadState And Threading.ThreadState.WaitSleepJoin) = Threading.ThreadState.WaitSleepJoin Then moThread.Interrupt()
+        ' A thread inside OnTimer sees the flag after the job returns. A task never started has none.
+        If moThread IsNot Nothing AndAlso (moThread.ThreadState And Threading.ThreadState.WaitSleepJoin) = Threading.ThreadState.WaitSleepJoin Then moThread.Interrupt()
     End Sub
 
 #Region " Methods to be used by the derived tasks "
