@@ -273,6 +273,36 @@ Public Class CoreTests
         End Sub
     End Class
 
+    Private Class GoneExternalApp
+        Inherits TestExternalApp
+        Public Gone As Boolean
+        Protected Overrides Function CheckExistingInstances() As Boolean
+            Return Not Gone
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub SharedResource_AnApplicationGoneIsNotLeftHeld()
+        Try
+            Dim oResource As GoneExternalApp = gfSharedResourceManager.getSharedResource(GetType(GoneExternalApp))
+            Dim oApp As Object = oResource.GetInstance()
+            oResource.ReleaseInstance()
+            oResource.Gone = True
+            Assert.Null(oResource.GetInstance())
+            oResource.Gone = False
+            Dim oOther As Object = Nothing
+            Dim oThread As New Threading.Thread(Sub()
+                                                   oOther = oResource.GetInstance(1)
+                                                   If oOther IsNot Nothing Then oResource.ReleaseInstance()
+                                               End Sub)
+            oThread.Start()
+            oThread.Join()
+            Assert.Same(oApp, oOther)
+        Finally
+            gfSharedResourceManager.CloseSharedResources()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub SharedResource_EachApplicationItsOwn_MadeAndWatchedAgainAfterClose()
         Try

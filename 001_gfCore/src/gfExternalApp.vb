@@ -42,10 +42,13 @@ Public MustInherit Class gfExternalApp
   ''' </summary>
   Private ReadOnly Property AppMutex() As Mutex
     Get
-      If moAppMutex Is Nothing Then
-        moAppMutex = New Mutex
-      End If
-      Return moAppMutex
+      ' Locked so that two threads asking at once share one mutex.
+      SyncLock Me
+        If moAppMutex Is Nothing Then
+          moAppMutex = New Mutex
+        End If
+        Return moAppMutex
+      End SyncLock
     End Get
   End Property
 
@@ -113,13 +116,15 @@ Public MustInherit Class gfExternalApp
 
   ''' <summary>
   ''' The timeout is in seconds, and -1 means the default. A successful call leaves the mutex held
-  ''' until ReleaseInstance. Returns Nothing on timeout.
+  ''' until ReleaseInstance. Returns Nothing, with the mutex not held, on timeout or when the
+  ''' application is gone.
   ''' </summary>
   Public Overridable Function GetInstance(Optional ByVal iTimeout As Integer = -1) As Object
     Try
       If iTimeout = -1 Then iTimeout = miDefaultWaitSecs
       If AppMutex.WaitOne(New TimeSpan(0, 0, 0, iTimeout), False) Then
-        Return Application
+        GetInstance = Application
+        If GetInstance Is Nothing Then AppMutex.ReleaseMutex()
       Else
         Console.WriteLine(Thread.CurrentThread.Name & " PS manager: unable to get application within the required time")
         Return Nothing
