@@ -191,6 +191,7 @@ Public Class CoreTests
         Dim oManager As New gfPluginManager(sPack, "BasicPluginsPack.dummy_trigger", bIsTrigger)
         Assert.True(bIsTrigger)
         Assert.IsAssignableFrom(Of gfTrigger)(oManager.CreateTool("dummy_trigger"))
+        Assert.Null(oManager.CreateTool("append_line"))
         oManager = New gfPluginManager(sPack, "BasicPluginsPack.append_line", bIsTrigger)
         Assert.False(bIsTrigger)
         Assert.NotNull(oManager.CreateAction("append_line"))

@@ -86,6 +86,8 @@ Public Class gfPluginManager
   Private Function FindType(ByVal sTypeName As String, ByVal eType As plugin_type) As Type
     Dim oType As Type
     Dim oTypeArray() As Type = getTypeArray(eType)
+    ' In test mode one of the two lists may never have been set.
+    If oTypeArray Is Nothing Then Return Nothing
     For Each oType In oTypeArray
       If oType.Name = sTypeName Then
         Return oType
