@@ -198,6 +198,17 @@ Public Class CoreTests
         Assert.NotNull(oManager.CreateTrigger("dummy_trigger"))
     End Sub
 
+    <Fact>
+    Public Sub GetPathFromNode_OfAnAttributeSelectsIt()
+        Dim oDoc As New XmlDocument
+        oDoc.LoadXml("<a xmlns:p=""urn:p""><b/><b x=""1"" p:y=""2""/></a>")
+        Dim oNames As New XmlNamespaceManager(oDoc.NameTable)
+        oNames.AddNamespace("p", "urn:p")
+        For Each oAttribute As XmlAttribute In oDoc.DocumentElement.LastChild.Attributes
+            Assert.Same(oAttribute, oDoc.SelectSingleNode(gfHelper.GetPathFromNode(oAttribute), oNames))
+        Next
+    End Sub
+
     Public Class count_line
         Inherits gfAction
         Public LineCount As New gfValueClass("LineCount")

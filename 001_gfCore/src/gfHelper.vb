@@ -132,7 +132,7 @@ Public Class gfHelper
     If node.NamespaceURI.CompareTo(String.Empty) <> 0 Then
       If node.Prefix.CompareTo(String.Empty) <> 0 Then
         If node.NodeType = Xml.XmlNodeType.Attribute Then
-          sQName = ""
+          sQName = "@"
         End If
         sQName &= node.Prefix & ":" & node.LocalName
       Else
@@ -145,7 +145,7 @@ Public Class gfHelper
       End If
     Else
       If node.NodeType = Xml.XmlNodeType.Attribute Then
-        sQName = "" & node.Name
+        sQName = "@" & node.Name
       Else
         sQName = node.Name
       End If
