@@ -96,9 +96,17 @@ Public Class InterfaceTests
     <Fact>
     Public Sub DoDosCommand_RunsTheCommand()
         Dim sFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Utils.DoDosCommand("echo done > " & sFile)
+        Assert.True(Utils.DoDosCommand("echo done > " & sFile))
         Assert.Equal("done", File.ReadAllText(sFile).Trim())
         File.Delete(sFile)
+        Assert.False(Utils.DoDosCommand("cat " & sFile))
+    End Sub
+
+    <Fact>
+    Public Sub DoDosCommand_ManyErrorsDoNotStopIt()
+        Dim oThread As New Threading.Thread(Sub() Utils.DoDosCommand("head -c 200000 /dev/zero >&2")) With {.IsBackground = True}
+        oThread.Start()
+        Assert.True(oThread.Join(20000))
     End Sub
 
 End Class

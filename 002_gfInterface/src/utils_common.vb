@@ -73,11 +73,16 @@ Partial Public Class Utils
         ' Sending "exit" after the command lets ReadToEnd finish when the shell closes its output.
         objStreamWriter.Write(sCommand & System.Environment.NewLine)
         objStreamWriter.Write("exit" & System.Environment.NewLine)
+        ' The errors are read alongside the output, so a shell writing many errors is not stopped
+        ' by a full pipe while the output is read.
+        Dim cmdErrors As System.Threading.Tasks.Task(Of String) = errorsReader.ReadToEndAsync()
         Dim cmdOuput As String = objStreamReader.ReadToEnd()
-        Dim cmdErrorsOutput As String = errorsReader.ReadToEnd()
+        Dim cmdErrorsOutput As String = cmdErrors.Result
         If Not objProcess.WaitForExit(1000) Then
             objProcess.Kill()
         End If
+        ' True when the shell has ended with exit code 0.
+        DoDosCommand = objProcess.HasExited AndAlso objProcess.ExitCode = 0
 
         objStreamWriter.Close()
         objStreamReader.Close()
