@@ -50,6 +50,7 @@ Public Class InterfaceTests
         Assert.Equal("AB**", String.Format(oFormat, "{0:U****}", "ab"))
         Assert.Equal("__ab", String.Format(oFormat, "{0:>____}", "ab"))
         Assert.Equal("yes", String.Format(oFormat, "{0:map 1,yes,0,no}", "1"))
+        Assert.Equal("ab*cd ef", String.Format(oFormat, "{0:****}", "ab cd ef"))
         Assert.Equal("2024-01-07 7", String.Format(oFormat, "{0:yyyy-MM-dd w}", New Date(2024, 1, 7)))
     End Sub
 

@@ -119,8 +119,9 @@ Partial Public Class Utils
             sTemp = String.Format("{0," & sJust & sFormat.Length & "}", sArg)
 
             'strings need to be padded with spaces instead of zeros
+            ' A value longer than the picture keeps its spaces past the picture's end.
             For iCode = 0 To sTemp.Length - 1
-                If sTemp.Chars(iCode) = " " Then
+                If sTemp.Chars(iCode) = " " AndAlso iCode < sFormat.Length Then
                     sLine = sLine & sFormat.Chars(iCode)
                 Else
                     sLine = sLine & sTemp.Chars(iCode)
