@@ -11,6 +11,8 @@ Public Class InterfaceTests
         Assert.Equal(New Date(2024, 1, 5, 9, 0, 0), Utils.CalcNextRunTime(dLast, "AT 09:00 mon,fri"))
         Assert.Equal(New Date(2024, 1, 3, 11, 0, 0), Utils.CalcNextRunTime(dLast, "AT 11:00"))
         Assert.True(Utils.CalcNextRunTime(dLast, "NEVER") > Now.AddDays(9))
+        Assert.Equal(dLast.AddMinutes(30), Utils.CalcNextRunTime(dLast, "EVERY 30min"))
+        Assert.Equal(dLast.AddMinutes(30), Utils.CalcNextRunTime(dLast, "EVERY 30 min"))
     End Sub
 
     <Fact>

@@ -307,9 +307,9 @@ Public Class Utils
 
     ''' <summary>
     ''' The unit text from SplitInterval goes to DateAdd as its interval code. It must be a
-    ''' code DateAdd accepts ("s", "n", "h", "d", "ww", ...), or the WHEN group's "w" (weeks) and
-    ''' "y" (years), which DateAdd would read as weekday and day of year. Note that "m" adds
-    ''' months, not minutes.
+    ''' code DateAdd accepts ("s", "n", "h", "d", "ww", ...), the WHEN group's "w" (weeks) and
+    ''' "y" (years), which DateAdd would read as weekday and day of year, or the words "min",
+    ''' "sec" and "hour" of the schedule's written form. Note that "m" adds months, not minutes.
     ''' </summary>
     Public Shared Function CalcNextRunTime_Duration(ByVal dLastRun As Date, ByVal sDuration As String) As Date
         'STD DURATION calcuations
@@ -319,6 +319,9 @@ Public Class Utils
         SplitInterval(sDuration, iDuration, sInterval)
         If sInterval = "w" Then sInterval = "ww"
         If sInterval = "y" Then sInterval = "yyyy"
+        If sInterval = "min" Then sInterval = "n"
+        If sInterval = "sec" Then sInterval = "s"
+        If sInterval = "hour" Then sInterval = "h"
         Return DateAdd(sInterval, iDuration, dLastRun)
 
     End Function
@@ -367,9 +370,9 @@ Public Class Utils
                 dNextRun = dNow.AddDays(10)
 
             Case Else
-                ' Any other verb, including DELAY, treats the second token as a duration added to
-                ' dLastRun.
-                dNextRun = CalcNextRunTime_Duration(dLastRun, sTime)
+                ' Any other verb, including DELAY, treats the second token, with a unit written
+                ' after a space ("30 min"), as a duration added to dLastRun.
+                dNextRun = CalcNextRunTime_Duration(dLastRun, sTime & sDays)
         End Select
 
         Return dNextRun
