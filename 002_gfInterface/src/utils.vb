@@ -621,7 +621,8 @@ Public Class Utils
         Catch ex As Exception
             'do nothing if it can't load the bitmap
         Finally
-            If Not mstream Is Nothing Then
+            ' An image needs its stream for as long as it is used: it is closed only when no image was made.
+            If Not mstream Is Nothing AndAlso ConvertBase64ToImage Is Nothing Then
                 mstream.Close()
             End If
             mstream = Nothing
