@@ -150,6 +150,31 @@ Public Class ThemesToolboxTests
         Return sb.ToString
     End Function
 
+    ' The dark pixels of a handler's label that a theme paints from (10, fStartY) to (190, fFinishY).
+    Private Shared Function LabelPixels(ByVal t As gfTheme, ByVal sLabel As String, ByVal fStartY As Single, ByVal fFinishY As Single, ByVal bDrawEventHandlers As Boolean) As List(Of Point)
+        Dim bmp As New Bitmap(200, 80), aPixels As New List(Of Point)
+        Using g As Graphics = Graphics.FromImage(bmp)
+            g.Clear(Color.White)
+            t.OnPaintEventHandlerForeground(g, New DrawStatus(DrawStatus.eDrawStatus.normal, DrawStatus.eHighlightStatus.normal), New PointF(10, fStartY), New PointF(190, fFinishY), sLabel, 20, bDrawEventHandlers)
+        End Using
+        For x As Integer = 0 To bmp.Width - 1
+            For y As Integer = 0 To bmp.Height - 1
+                If bmp.GetPixel(x, y).GetBrightness < 0.5 Then aPixels.Add(New Point(x, y))
+            Next
+        Next
+        Return aPixels
+    End Function
+
+    <Fact>
+    Public Sub Themes_LabelLiesAlongTheHandlersArrow()
+        For Each t As gfTheme In New gfTheme() {New theme_blue_monday, New theme_ruby_tuesday}
+            ' Event handlers shown: the arrow ends at the midpoint (100), and so does its label.
+            Dim aPixels As List(Of Point) = LabelPixels(t, "Then", 40, 40, True)
+            Assert.NotEmpty(aPixels)
+            Assert.All(aPixels, Sub(p) Assert.InRange(p.X, 10, 100))
+        Next
+    End Sub
+
     <Fact>
     Public Sub Themes_DrawEachElementInEachStatus()
         Dim sBlank As String = Paint(Sub(g)

@@ -281,7 +281,7 @@ Public Class theme_blue_monday
         End Select
 
         newFont = CaptionFont(12)
-        DrawHelpers.labelArrow(g, arrow_start, arrow_finish, sLabel, newBrush, newOutline, newFont, iTagWidth)
+        DrawHelpers.labelArrow(g, arrow_start, label_loc, sLabel, newBrush, newOutline, newFont, iTagWidth)
     End Sub
 
     Public Overrides Sub OnPaintEventHandlerBackground(ByRef g As System.Drawing.Graphics, ByRef oDrawStatus As DrawStatus, ByVal arrow_start As System.Drawing.PointF, ByVal arrow_finish As System.Drawing.PointF, ByVal next_start As System.Drawing.PointF, ByVal iTagWidth As Integer, ByVal bDrawEventHandlers As Boolean)

@@ -280,7 +280,7 @@ Public Class theme_ruby_tuesday
 
         Dim font_trigger As Font = CaptionFont(12)
 
-        DrawHelpers.labelArrow(g, arrow_start, arrow_finish, sLabel, fgBrush, penOutline, font_trigger, iTagWidth)
+        DrawHelpers.labelArrow(g, arrow_start, pointNext, sLabel, fgBrush, penOutline, font_trigger, iTagWidth)
 
     End Sub
 
