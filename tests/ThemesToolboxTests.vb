@@ -172,6 +172,12 @@ Public Class ThemesToolboxTests
             Dim aPixels As List(Of Point) = LabelPixels(t, "Then", 40, 40, True)
             Assert.NotEmpty(aPixels)
             Assert.All(aPixels, Sub(p) Assert.InRange(p.X, 10, 100))
+            ' Diagonal: the label slopes as the slanted part from (30, 10) to (130, 70), by atan(60 / 100).
+            aPixels = LabelPixels(t, "Then Then Then", 10, 70, False)
+            Dim fX As Double = aPixels.Average(Function(p) p.X), fY As Double = aPixels.Average(Function(p) p.Y)
+            Dim fXX As Double = aPixels.Average(Function(p) (p.X - fX) ^ 2), fYY As Double = aPixels.Average(Function(p) (p.Y - fY) ^ 2)
+            Dim fXY As Double = aPixels.Average(Function(p) (p.X - fX) * (p.Y - fY))
+            Assert.InRange(Math.Atan2(2 * fXY, fXX - fYY) / 2 * 180 / Math.PI, 28, 34)
         Next
     End Sub
 

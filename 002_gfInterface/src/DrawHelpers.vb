@@ -261,7 +261,8 @@ Public Module DrawHelpers
                     g.TranslateTransform(mpt1.X + iTagWidth, mpt1.Y)
 
                     'rotate the canvas.. then the drawing origin
-                    g.RotateTransform(90 - calculateLineAngleDeg(mpt2.X - mpt1.X - iTagWidth * 2, mpt2.Y - mpt1.Y))
+                    ' By the slanted part that drawArrow draws, from iTagWidth after mpt1 to 3 × iTagWidth before mpt2.
+                    g.RotateTransform(90 - calculateLineAngleDeg(mpt2.X - mpt1.X - iTagWidth * 4, mpt2.Y - mpt1.Y))
 
                     Dim center As PointF = GetMidPoint(oBounds)
                     g.TranslateTransform(0, -(center.Y) - textSize.Height / 2)
