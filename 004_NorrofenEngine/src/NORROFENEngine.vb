@@ -74,6 +74,7 @@ Public Class NORROFENEngine
 
 		Dim clientFormatter As New Runtime.Remoting.Channels.BinaryClientFormatterSinkProvider()
 		clientFormatter.Next = New gfInterface.gfComInterface.ReplyClosingSinkProvider()
+		' Full, as SubscribeForEvents and Disconnect take the client's callback object (an ObjRef), which Low refuses.
 		serverFormatter.TypeFilterLevel = Runtime.Serialization.Formatters.TypeFilterLevel.Full
 
 		Dim properties As New Collections.Hashtable()

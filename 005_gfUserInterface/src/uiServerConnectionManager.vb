@@ -670,7 +670,8 @@ Public Class uiServerConnectionManager
         oClientProvider = New BinaryClientFormatterSinkProvider
         oClientProvider.Next = New gfComInterface.ReplyClosingSinkProvider
         oServerProvider = New BinaryServerFormatterSinkProvider
-        oServerProvider.TypeFilterLevel = TypeFilterLevel.Full
+        ' The engine calls back only with plain values (IClient.ReceiveMessage), which Low reads.
+        oServerProvider.TypeFilterLevel = TypeFilterLevel.Low
 
         optionsHTTP = New Hashtable
         optionsHTTP.Add("port", 0)       'setting port to 0 will effectively give me two-way, 
