@@ -66,6 +66,25 @@ Public Class EngineTests
         oPort.Stop()
     End Sub
 
+    ' The service logs that the engine started only where StartEngine came back without an error.
+    <Fact>
+    Public Sub Engine_PortInUse_StartFailsToItsCaller()
+        Dim oPort As New Net.Sockets.TcpListener(Net.IPAddress.Any, 59153)
+        oPort.Start()
+        Dim oError As Exception = Nothing
+        Dim oThread As New Threading.Thread(Sub()
+                                                Try
+                                                    Call New NorrofenEngine.NORROFENEngine().StartEngine()
+                                                Catch ex As Exception
+                                                    oError = ex
+                                                End Try
+                                            End Sub)
+        oThread.Start()
+        oThread.Join()
+        oPort.Stop()
+        Assert.IsAssignableFrom(Of System.Net.Sockets.SocketException)(oError)
+    End Sub
+
     <Fact>
     Public Sub Window_ShowsMessagesNewestFirst_CutAt5000()
         Dim oWindow As New NORROFENEngineWindow

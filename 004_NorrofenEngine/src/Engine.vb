@@ -48,7 +48,11 @@ Module Engine
 
     Public Sub StartEngine()
 
-        NORROFEN_Engine.StartEngine()
+        Try
+            NORROFEN_Engine.StartEngine()
+        Catch
+            ' The engine window shows the error.
+        End Try
 
     End Sub
 

@@ -35,6 +35,8 @@ Public Class NORROFENEngine
 		Catch ex As Exception
 
 			Call ProcessError(ex)
+			' The caller learns that the engine is not running (the service's OnStart logs it).
+			Throw
 
 		End Try
 
