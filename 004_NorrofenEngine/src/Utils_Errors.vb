@@ -21,9 +21,13 @@ Public Class Utils_Errors
 
     Public Shared Function FormatError(ByVal ex As Exception)
         ' Takes the text between the last "at " and the last "(". For example, "at X.Y.Z(Int32 n)"
-        ' yields "X.Y.Z". ex must have been thrown, or StackTrace is Nothing.
-        Dim i As Integer = ex.StackTrace.LastIndexOf("at ") + 3
-        Dim sFrom As String = ex.StackTrace.Substring(i, ex.StackTrace.LastIndexOf("(") - i)
+        ' yields "X.Y.Z". An exception never thrown (such as a wrapped inner one) has no stack
+        ' trace and is named ".net System", as gfInterface's FormatError names it.
+        Dim sFrom As String = ".net System"
+        If Not ex.StackTrace Is Nothing Then
+            Dim i As Integer = ex.StackTrace.LastIndexOf("at ") + 3
+            sFrom = ex.StackTrace.Substring(i, ex.StackTrace.LastIndexOf("(") - i)
+        End If
 
         Dim s As String = sFrom & ": " & ex.Message & vbCrLf
         If Not ex.InnerException Is Nothing Then
