@@ -118,8 +118,9 @@ Public Class NORROFENApplicationContext
 			Me.showConfigMenuItem.Enabled = False
 			Dim frmEngineConfig As New frmConfigureEngine
 			Call frmEngineConfig.ShowDialog()
+			frmEngineConfig.Dispose()
 		Catch ex As Exception
-
+			Utils_Errors.MsgBoxWithEventLog("The configuration could not be shown: " & ex.Message, "NORROFEN Engine", ex)
 		Finally
 			Me.showConfigMenuItem.Enabled = True
 		End Try
