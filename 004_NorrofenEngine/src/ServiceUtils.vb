@@ -26,8 +26,13 @@ Public Class ServiceUtils
 
             If bInstall Then
                 ' Commit runs only after Install completes. A failure in either step returns
-                ' False.
-                objInstaller.Install(objSavedState) 'This is the same as InstallUtilLib.Install(strFullName) 
+                ' False; an Install that fails partway is rolled back first.
+                Try
+                    objInstaller.Install(objSavedState) 'This is the same as InstallUtilLib.Install(strFullName) 
+                Catch
+                    objInstaller.Rollback(objSavedState)
+                    Throw
+                End Try
                 objInstaller.Commit(objSavedState)
             Else
                 objInstaller.Uninstall(objSavedState)
