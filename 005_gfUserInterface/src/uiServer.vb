@@ -59,7 +59,7 @@ Public NotInheritable Class uiServer
         MyBase.New(getAttribute(oServerConfig, "name"), "", "", "", oManager)
         server_shared_new(oManager, dckPanel, getEnumFromName(getAttribute(oServerConfig, "logging_level"), egfMessageCodes.Debug), eConnectionProtocols.http, safeCBoolean(getAttribute(oServerConfig, "local"), False))
         msUser = getAttribute(oServerConfig, "user")
-        msHash = getAttribute(oServerConfig, "hash")
+        msHash = UnprotectHash(getAttribute(oServerConfig, "hash"))
         msSalt = getAttribute(oServerConfig, "salt")
         mfrmServerForm.ShowForm()
         mfrmServerForm.LoadConfig(oServerConfig)
@@ -116,7 +116,7 @@ Public NotInheritable Class uiServer
         xmlWriter.WriteAttributeString("logging_level", GetEnumName(LoggingLevel))
         xmlWriter.WriteAttributeString("local", Local)
         xmlWriter.WriteAttributeString("user", User)
-        xmlWriter.WriteAttributeString("hash", PasswordHash)
+        xmlWriter.WriteAttributeString("hash", ProtectHash(PasswordHash))
         xmlWriter.WriteAttributeString("salt", PasswordSalt)
         ' The form writes inside the server element, so its output must follow all the attributes.
         ' XmlTextWriter rejects attributes written after child content.
@@ -170,6 +170,21 @@ Public NotInheritable Class uiServer
         ' Only the hash is kept; the plain password is not stored in any field.
         msHash = getPasswordHash(sUser, sPassword)
     End Sub
+
+    ' The hash is the credential the engine takes, so the config file holds it encrypted for this
+    ' user (DPAPI); a file written before holds it plain, and that is read as it is.
+    Private Shared Function ProtectHash(ByVal sHash As String) As String
+        If sHash = "" Then Return ""
+        Return Convert.ToBase64String(System.Security.Cryptography.ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(sHash), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
+    End Function
+
+    Private Shared Function UnprotectHash(ByVal sStored As String) As String
+        Try
+            Return System.Text.Encoding.UTF8.GetString(System.Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(sStored), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
+        Catch ex As Exception
+            Return sStored
+        End Try
+    End Function
 
 #Region " ConnectionReturned "
     Public ReadOnly Property ConnectionReturned() As Boolean
