@@ -270,6 +270,7 @@ Public Class RemoteTests
         Assert.True(oMailer.Join(10000))
         Assert.Contains("RCPT TO: <" & ui.helpdesk_email & ">", sMail)
         Assert.Contains("filename=""error_report.txt""", sMail)
+        Assert.Contains("Please find attached details of the error.", sMail)
         Assert.Contains("saved to " & ExtendedErrorHandler.DefaultReportFile, SendReport())
     End Sub
 

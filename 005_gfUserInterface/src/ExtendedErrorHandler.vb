@@ -77,8 +77,8 @@ Public Class ExtendedErrorHandler
             TheMessage.BodyFormat = MailFormat.Text
             TheMessage.To = sToAddress
             TheMessage.From = "NORROFEN <norrofen@" & Net.Dns.GetHostName() & ">"
-            TheMessage.Subject = "NORROFEN Error Report"
-            TheMessage.Body = "Please find the error report attached."
+            TheMessage.Subject = sSubject
+            TheMessage.Body = sBody
 
             ' An empty path sends the message without an attachment.
             If sAttachmentFile <> "" Then
