@@ -449,6 +449,17 @@ Public Class DesignerTests
                     ui.setTheme("blue monday")
                     ui.SaveSettings()
                 End Sub)
+
+        ' A font size of 0 is refused with an error, and the drawing keeps its font.
+        Dim oFont As Drawing.Font = ui.drawFont
+        Dim oSized As frmConfig = F.OnGui(Function() New frmConfig With {.moParent = ui.mainForm})
+        F.OnGui(Sub()
+                    oSized.Show()
+                    DesignerFixture.Find(oSized, "txtSize").Text = "0"
+                End Sub)
+        F.Modal(Sub() CType(DesignerFixture.Find(oSized, "cmdApply"), Button).PerformClick())
+        Assert.Same(oFont, ui.drawFont)
+        F.OnGui(Sub() oSized.Close())
     End Sub
 
     <Fact>

@@ -35,7 +35,6 @@ Public Class frmConfig
         ui.elementSpacingY = CInt(Me.txtElementYSpacing.Text)
         ui.taskSpacingY = CInt(Me.txtTaskXSpacing.Text)
         ui.tagWidth = CInt(Me.txtTagWidth.Text)
-        ui.drawFont = Nothing
         ' Font throws when the size is zero or negative.
         ui.drawFont = New System.Drawing.Font(Me.txtFace.Text, CSng(Me.txtSize.Text))
         ' The bold font is built from the new drawFont, so this must follow it.
