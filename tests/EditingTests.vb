@@ -115,6 +115,23 @@ Public Class EditingTests
             Assert.NotEqual(sFirst, oDoc.SelectSingleNode("norrofen/trigger[2]/@guid").Value)
             Assert.Equal(2, oDoc.SelectNodes("norrofen/trigger[@name='dummy_trigger'][not(param)]").Count)
         Next
+
+        ' A trigger dropped on the canvas beyond the server's drawing (zoomed out to 50%, which
+        ' shows space beyond it), where DragOver accepts it, is a new task too.
+        Dim oDocument As frmDocServer = F.Document()
+        Dim oCanvas As Control = F.OnGui(Function() DesignerFixture.Find(oDocument, "panFlowchart"))
+        Dim oZoom As NumericUpDown = F.OnGui(Function()
+                                                 oDocument.Activate()
+                                                 Return CType(DesignerFixture.Find(DesignerFixture.Find(ui.mainForm, "panTools"), "nudZoom"), NumericUpDown)
+                                             End Function)
+        F.OnGui(Sub() oZoom.Value = 50)
+        Dim oDrop As DragEventArgs = F.OnGui(Function()
+                                                 Dim pt As Drawing.Point = oCanvas.PointToScreen(New Drawing.Point(oCanvas.ClientSize.Width - 5, oCanvas.ClientSize.Height - 5))
+                                                 Return New DragEventArgs(New DataObject(New Toolbox.ToolBoxEventArgs("dummy_trigger", 0, F.Server.PlugIns.GetPlugIn("dummy_trigger"))), 0, pt.X, pt.Y, DragDropEffects.All, DragDropEffects.All)
+                                             End Function)
+        ui.mainForm.BeginInvoke(New Action(Sub() DesignerFixture.Raise(oCanvas, "OnDragDrop", oDrop)))
+        Assert.True(DesignerFixture.WaitFor(Function() F.OnGui(Function() F.Server.TaskCount) = 5))
+        F.OnGui(Sub() oZoom.Value = 100)
     End Sub
 
     <Fact>

@@ -199,6 +199,8 @@ Public Class frmDocServer
             If oData.ObjectReference Is Nothing = False AndAlso TypeOf oData.ObjectReference Is uiPlugInClass Then
                 oPlugIn = oData.ObjectReference
                 oGraphicObject = HighlightMouseHover(oPoint.X, oPoint.Y)
+                ' Empty space outside the server takes a trigger, as DragOver accepts it there.
+                If oGraphicObject Is Nothing AndAlso oPlugIn.IsTrigger Then oGraphicObject = moServer
                 If oGraphicObject IsNot Nothing Then
                     SelectElement(oGraphicObject)
 
