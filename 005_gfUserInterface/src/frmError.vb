@@ -33,16 +33,18 @@ Public Class frmError
         MyBase.New()
         InitializeComponent()
         Me.Text = sCaption
-        If sError = "" Then
+        If sError = "" AndAlso Not ex Is Nothing Then
             sError = ex.Message
         End If
         lblError.Text = sError
         lblHelp.Text = sHelp
-        Dim sDetails As String = ex.Message + vbCrLf + vbCrLf + ex.StackTrace
-        If Not ex.InnerException Is Nothing Then
-            sDetails = sDetails + vbCrLf + "Innner exception:" + vbCrLf + ex.InnerException.Message + vbCrLf + ex.InnerException.StackTrace
+        If Not ex Is Nothing Then
+            Dim sDetails As String = ex.Message + vbCrLf + vbCrLf + ex.StackTrace
+            If Not ex.InnerException Is Nothing Then
+                sDetails = sDetails + vbCrLf + "Innner exception:" + vbCrLf + ex.InnerException.Message + vbCrLf + ex.InnerException.StackTrace
+            End If
+            txtDetails.Text = sDetails
         End If
-        txtDetails.Text = sDetails
         mEx = ex
         cmdDetails.Visible = Not ex Is Nothing
         ' Only Nothing hides Send Report; an empty address still shows it.
