@@ -182,7 +182,7 @@ Partial Class frmServerProperties
         '
         'cmdCancel
         '
-        Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.cmdCancel.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.cmdCancel.Location = New System.Drawing.Point(342, 376)
         Me.cmdCancel.Name = "cmdCancel"
