@@ -74,7 +74,7 @@ Public Class uiDrawOptions
         Return New Point(convertX_WindowToModel(ptPoint.X), convertY_WindowToModel(ptPoint.Y))
     End Function
     Public Function WindowToModel(ByVal szSize As System.Drawing.Size) As System.Drawing.Size
-        Return New Size(convertX_WindowToModel(szSize.Width), convertY_WindowToModel(szSize.Height))
+        Return New Size(szSize.Width / ptScale.X, szSize.Height / ptScale.Y)
     End Function
     Public Function WindowToModel(ByVal rectWindow As System.Drawing.Rectangle) As System.Drawing.Rectangle
         Return New Rectangle(WindowToModel(rectWindow.Location), WindowToModel(rectWindow.Size))
@@ -92,7 +92,7 @@ Public Class uiDrawOptions
         Return New Point(convertX_ModelToWindow(ptPoint.X), convertY_ModelToWindow(ptPoint.Y))
     End Function
     Public Function ModelToWindow(ByVal szSize As System.Drawing.Size) As System.Drawing.Size
-        Return New Size(convertX_ModelToWindow(szSize.Width), convertY_ModelToWindow(szSize.Height))
+        Return New Size(szSize.Width * ptScale.X, szSize.Height * ptScale.Y)
     End Function
     Public Function ModelToWindow(ByVal rectWindow As System.Drawing.Rectangle) As System.Drawing.Rectangle
         Return New Rectangle(ModelToWindow(rectWindow.Location), ModelToWindow(rectWindow.Size))
