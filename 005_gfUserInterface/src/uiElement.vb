@@ -675,6 +675,7 @@ Public NotInheritable Class uiAction
 		If MyBase.DoRemove(bConfirmed) Then
 			'Use the parent window to do all the work
 			Call ParentEventHandler.RemoveAction(Me)
+			Return True
 		End If
 	End Function
 

@@ -92,7 +92,7 @@ Public NotInheritable Class uiTrigger
 
             'Remove from server
             ParentServer.RemoveTask(ParentTask)
-
+            Return True
         End If
     End Function
 
