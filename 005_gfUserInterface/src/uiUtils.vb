@@ -30,8 +30,8 @@ Private Declare Function IsAppThemed Lib "uxtheme.dll" () As Boolean
 
 
 ''' <summary>
-''' Returns what IsAppThemed reports for this process; the version and export checks above only
-''' decide whether uxtheme.dll gets loaded and probed.
+''' Returns what IsAppThemed reports for this process where the version and export checks find
+''' uxtheme.dll and an active theme; elsewhere False, without calling into uxtheme.dll.
 ''' </summary>
 Public Shared Function IsVisualStylesEnabled() As Boolean
     'Checks for Theme / Visual Styles support
@@ -76,7 +76,7 @@ Public Shared Function IsVisualStylesEnabled() As Boolean
         FreeLibrary(iHandleDLL)
     End If
 
-    Return IsAppThemed()
+    Return IsVisualStylesEnabled AndAlso IsAppThemed()
 
 End Function
 
