@@ -179,7 +179,7 @@ Public Class uiMenuItem
                                        e.Bounds.Width - 30, e.Bounds.Height)
 
 
-        ImageBMP = New Bitmap(Me.moPlugIn.Image)
+        ImageBMP = New Bitmap(Me.PlugIn.Image)
         DrawImage = New Bitmap(18, 18)
         g = Graphics.FromImage(DrawImage)
 
