@@ -580,7 +580,7 @@ Public NotInheritable Class uiServer
 
         Dim otskUITask As New uiTask(Me, oFragmentNode, iTaskID, False)
 
-        malTasks.Insert(iTaskID, otskUITask)
+        malTasks.Add(otskUITask)
 
         MarkAsDirty()
 
