@@ -143,6 +143,16 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub Dialog_SavedAnyWay_StoresTheValidValues()
+        Dim oDialog As Form = Dialog(moTask)
+        Field(oDialog, "interval|0|client-WHEN|UP").value = "ten"
+        Field(oDialog, "text|1||UP").value = "tock"
+        Assert.Equal("NORROFEN Settings", Answering(Sub(oQuestion) oQuestion.DialogResult = DialogResult.Yes, Sub() Click(oDialog, "cmdOK")))
+        Assert.False(oDialog.Visible)
+        Assert.Equal("tock", moAction("text"))
+    End Sub
+
+    <Fact>
     Public Sub ReplaceTool_MapsAHandlerToTheChosenEvent()
         Answering(Sub(oReplace)
                       Dim oGrid As DataGrid = CType(oReplace.Controls.Find("dgMapping", True)(0), DataGrid)

@@ -257,6 +257,7 @@ Public Class frmToolProperties
                         & "(Hover the mouse pointer over red 'INVALID' to see the problem.)", MsgBoxStyle.YesNo Or MsgBoxStyle.Exclamation, "NORROFEN Settings") = MsgBoxResult.No Then
                         Return False
                     End If
+                    PropertyUtils.UpdateParameters(malParameters, panParams)
                 End If
             End If
 
