@@ -165,4 +165,13 @@ Public Class SettingsTests
         Assert.DoesNotContain("on_timer", sXML)
     End Sub
 
+    <Fact>
+    Public Sub ReplaceTool_KeepsEachHandlerOfAnEventWithValues()
+        For Each sValue As String In New String() {"42", "43"}
+            moTask.Trigger.AddEventHandler(moTask.Trigger.PlugInClass.GetEvent("on_error"), sValue, moServer.PlugIns.GetPlugIn("append_line"))
+        Next
+        Answering(Sub(oReplace) Click(oReplace, "cmdOK"), Sub() moTask.ReplaceTrigger(moServer.PlugIns.GetPlugIn("dummy_trigger")))
+        Assert.Matches("<on_event name=""on_error""[^>]* value=""43""[^>]*>\s*<action name=""append_line""", moServer.getXML())
+    End Sub
+
 End Class

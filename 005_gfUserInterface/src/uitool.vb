@@ -693,8 +693,6 @@ Public MustInherit Class uiTool
                     Return oEventHandler
                 ElseIf oEventHandler.Value = sValue Then
                     Return oEventHandler
-                Else
-                    Return Nothing
                 End If
             End If
         Next
