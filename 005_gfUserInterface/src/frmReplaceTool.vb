@@ -71,6 +71,7 @@ Public Class frmReplaceTool
             Return ShowDialog()
         Catch ex As Exception
             MsgBox(ex.Message)
+            Return eReturn.replace_cancel
         End Try
     End Function
 
