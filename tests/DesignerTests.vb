@@ -491,7 +491,9 @@ Public Class DesignerTests
         Assert.Equal("Information", oServer.Attributes("logging_level").Value)
         Assert.Equal("True", oServer.Attributes("local").Value)
         Assert.Equal("designer-test", oServer.Attributes("user").Value)
-        Assert.Equal(F.Hash, oServer.Attributes("hash").Value)
+        ' The hash that logs in is kept encrypted for the user, and reads back as the server's.
+        Assert.NotEqual(F.Hash, oServer.Attributes("hash").Value)
+        Assert.Equal(F.Hash, Text.Encoding.UTF8.GetString(System.Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(oServer.Attributes("hash").Value), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser)))
         Assert.NotNull(oServer.Attributes("zoom_x"))
     End Sub
 

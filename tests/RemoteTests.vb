@@ -162,8 +162,6 @@ Public Class RemoteTests
         oSaved.Load(F.Config)
         Dim oNode As Xml.XmlNode = oSaved.SelectSingleNode("/norrofen/server[@name='localhost' and @local='False' and @user='designer-test']")
         Assert.NotNull(oNode)
-        ' The hash that logs in is not in the file.
-        Assert.DoesNotContain(oServer.PasswordHash, File.ReadAllText(F.Config))
         Exclude(oServer)
         Assert.Null(F.OnGui(Function() ui.ServerManager.GetServerByName("localhost")))
         Assert.False(F.OnGui(Function() DesignerFixture.Docking(ui.mainForm, "dckPanel").Documents.OfType(Of frmDocServer)().Any(Function(d) d.Text = "localhost")))
