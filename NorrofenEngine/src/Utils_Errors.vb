@@ -42,8 +42,6 @@ Public Class Utils_Errors
     ''' XML errors report only the message and the line,column position, with no stack trace.
     ''' </summary>
     Public Shared Function FormatError(ByVal ex As System.Xml.XmlException)
-        Dim s As String = ex.Message & " @ " & ex.LineNumber & "," & ex.LinePosition
-
-        Return s
+        Return ex.Message & " @ " & ex.LineNumber & "," & ex.LinePosition
     End Function
 End Class
