@@ -313,12 +313,12 @@ Public Class theme_blue_monday
             End If
         Else
             'Draw target planner
-            Dim outline_stuffer As Pen
+            Dim blink_pen As Pen
 
             ' Blinking adds a 4 px green pen as the extra outline. Otherwise Nothing is passed.
-            outline_stuffer = CType(IIf(oDrawStatus.isBlinked, New Pen(Color.Green, 4), Nothing), Pen)
+            blink_pen = CType(IIf(oDrawStatus.isBlinked, New Pen(Color.Green, 4), Nothing), Pen)
 
-            DrawHelpers.drawArrow(g, arrow_start, arrow_finish, outline, iTagWidth, False, outline_stuffer)
+            DrawHelpers.drawArrow(g, arrow_start, arrow_finish, outline, iTagWidth, False, blink_pen)
         End If
 
 
