@@ -84,7 +84,7 @@ Public Class theme_blue_monday
             ' Centres the icon horizontally in the area and places it 5 px below the top. Example:
             ' area X = 0, width 64, icon 32 wide gives X = 16.
             Dim icon_loc As New PointF(oTouchedArea.X + (oTouchedArea.Width / 2) - (oToolIcon.Width / 2), oTouchedArea.Y + 5)
-            Dim label_loc As New RectangleF(icon_loc, oToolIcon.Size)
+            Dim icon_rect As New RectangleF(icon_loc, oToolIcon.Size)
 
             Dim rect_caption As RectangleF = oTouchedArea
 
@@ -92,11 +92,11 @@ Public Class theme_blue_monday
             ' equals icon_caption_gap. Example: area Y = 0, height 53, icon 32 high gives half =
             ' 16; Inflate moves Y to 16 and height to 21, Offset moves Y to 37, where the icon
             ' ends (5 + 32).
-            Dim hor As Object = label_loc.Height / 2
-            rect_caption.Inflate(0, -hor)
-            rect_caption.Offset(0, hor + icon_caption_gap)
+            Dim half_height As Object = icon_rect.Height / 2
+            rect_caption.Inflate(0, -half_height)
+            rect_caption.Offset(0, half_height + icon_caption_gap)
 
-            Dim r As RectangleF = label_loc
+            Dim r As RectangleF = icon_rect
             ' The state ellipse and the blink ring use the icon box grown 5 px on every side, so
             ' they frame the icon.
             r.Inflate(5, 5)
@@ -111,20 +111,20 @@ Public Class theme_blue_monday
             ' new state, the icon and the caption are drawn over it.
             g.FillRectangle(New SolidBrush(oBackCol), oTouchedArea)
 
-            Dim penFont As Brush
+            Dim caption_brush As Brush
             ' Only the non-normal states fill an ellipse. Both highlighted states draw the caption
             ' in blue.
             Select Case oDrawStatus.Status
                 Case DrawStatus.eDrawStatus.normal
-                    penFont = Brushes.Black
+                    caption_brush = Brushes.Black
                 Case DrawStatus.eDrawStatus.highlighted
-                    penFont = Brushes.Blue
+                    caption_brush = Brushes.Blue
                     g.FillEllipse(New Drawing2D.LinearGradientBrush(r, highlite_high, highlite_low, -30), r)
                 Case DrawStatus.eDrawStatus.selected
-                    penFont = Brushes.Black
+                    caption_brush = Brushes.Black
                     g.FillEllipse(New Drawing2D.LinearGradientBrush(r, sel_high, sel_low, -30), r)
                 Case DrawStatus.eDrawStatus.selected_highlighted
-                    penFont = Brushes.Blue
+                    caption_brush = Brushes.Blue
                     g.FillEllipse(New Drawing2D.LinearGradientBrush(r, sel_high, sel_low, -30), r)
             End Select
 
@@ -134,9 +134,9 @@ Public Class theme_blue_monday
             End If
 
 
-            g.DrawImage(oToolIcon, label_loc)
+            g.DrawImage(oToolIcon, icon_rect)
             ' The caption uses a 12 px font, and NoClip lets the text run past the caption band.
-            g.DrawString(sLabel, CaptionFont(12), penFont, rect_caption, gfThemes.theme_blue_monday.ToolCaptionAlignment)
+            g.DrawString(sLabel, CaptionFont(12), caption_brush, rect_caption, gfThemes.theme_blue_monday.ToolCaptionAlignment)
 
 
         End With
