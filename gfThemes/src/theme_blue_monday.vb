@@ -69,8 +69,7 @@ Public Class theme_blue_monday
     Public Overrides Function getToolTouchRect(ByRef oToolIcon As System.Drawing.Image) As System.Drawing.SizeF
         ' Sets the area each tool takes: twice the icon width, and 1.5 times the icon height plus
         ' the caption gap. Example: a 32x32 icon gives 64 x 53.
-        Dim oRet As New SizeF(oToolIcon.Width * 2, (oToolIcon.Height * 1.5) + icon_caption_gap)
-        Return oRet
+        Return New SizeF(oToolIcon.Width * 2, (oToolIcon.Height * 1.5) + icon_caption_gap)
     End Function
     Public Overrides Sub OnPaintTool(ByRef g As System.Drawing.Graphics, _
                                      ByRef oTouchedArea As System.Drawing.RectangleF, _
@@ -150,7 +149,7 @@ Public Class theme_blue_monday
             With g
 
 
-                Dim NewRect As RectangleF = CType(oButton.ClientRectangle, RectangleF)
+                Dim NewRect As RectangleF = oButton.ClientRectangle
                 ' Insets the shape 4 px at top and bottom and 2 px on the right. Example: a 120x32
                 ' button gives (0, 4, 118, 24).
                 Dim Edge_Rect As RectangleF = New RectangleF(NewRect.X, NewRect.Y + iMargin, NewRect.Width - 2, NewRect.Height - (iMargin * 2))
@@ -201,8 +200,6 @@ Public Class theme_blue_monday
                 .DrawImage(oToolIcon, icon_container_rect)
 
 
-                Dim newBrush As Object = Brushes.Black
-
                 ' The height comes from a fixed 32, not from the button, so it stays (32 - 10) / 2
                 ' = 11 px at any button size.
                 Dim font_h As Object = (32 - ((iMargin + 1) * 2)) / 2
@@ -210,7 +207,7 @@ Public Class theme_blue_monday
                 ' Anti-aliasing is turned off only for the caption. The shape and the icon above
                 ' were drawn smoothed.
                 .SmoothingMode = Drawing2D.SmoothingMode.None
-                .DrawString(sCaption, CaptionFont(CInt(font_h)), CType(newBrush, Brush), sub_rect, gfThemes.theme_blue_monday.ToolItemCaptionAlignment)
+                .DrawString(sCaption, CaptionFont(CInt(font_h)), Brushes.Black, sub_rect, gfThemes.theme_blue_monday.ToolItemCaptionAlignment)
 
             End With
         Catch exp As Exception

@@ -210,13 +210,12 @@ Public Class theme_ruby_tuesday
 
                 .DrawImage(oToolIcon, rectIcon)
 
-                Dim fOut = Brushes.Black
                 ' Fixed at (32 - 10) / 2 = 11 px, whatever the button height.
                 Dim fSize As Single = ((32 - (offset + 1) * 2) / 2)
 
                 ' Anti-aliasing was wanted for the fill only and is turned off before the caption.
                 .SmoothingMode = SmoothingMode.None
-                .DrawString(sCaption, CaptionFont(fSize), fOut, rectCaption, ToolItemCaptionAlignment)
+                .DrawString(sCaption, CaptionFont(fSize), Brushes.Black, rectCaption, ToolItemCaptionAlignment)
 
             End With
         Catch ex As Exception
