@@ -301,7 +301,7 @@ Public Class theme_ruby_tuesday
         Dim bgPen As Pen = New Pen(highColor, 10)
 
         Dim pointNext As PointF
-        Dim penArrowToNext As Pen
+        Dim penBlink As Pen
         ' Unlike the foreground, the midpoint is always computed here, since the marker needs it.
         pointNext = New PointF(CInt((arrow_finish.X - arrow_start.X) / 2) + arrow_start.X, arrow_finish.Y)
 
@@ -318,8 +318,8 @@ Public Class theme_ruby_tuesday
         Else
             ' IIf evaluates both branches, so the green pen is created even when not blinking;
             ' only a blinking handler passes it to drawArrow.
-            penArrowToNext = CType(IIf(oDrawStatus.isBlinked, New Pen(Color.Green, 4), Nothing), Pen)
-            drawArrow(g, arrow_start, arrow_finish, bgPen, iTagWidth, False, penArrowToNext)
+            penBlink = CType(IIf(oDrawStatus.isBlinked, New Pen(Color.Green, 4), Nothing), Pen)
+            drawArrow(g, arrow_start, arrow_finish, bgPen, iTagWidth, False, penBlink)
         End If
         If bDrawEventHandlers Then
             ' The 10 x 10 marker starts at the midpoint and extends to its right, centred only
