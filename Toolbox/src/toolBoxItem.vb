@@ -4,9 +4,9 @@ Public Class ToolBoxEventArgs
     Public ItemId As String = ""
     Public ItemIndex As Integer = -1
     Public ObjectReference As Object = Nothing
-    Public Sub New(ByVal ic As String, ByVal ii As Integer,ByVal object_reference as Object)
-        ItemId = ic
-        ItemIndex = ii
+    Public Sub New(ByVal item_id As String, ByVal item_index As Integer,ByVal object_reference as Object)
+        ItemId = item_id
+        ItemIndex = item_index
         ObjectReference = object_reference
     End Sub
 End Class
