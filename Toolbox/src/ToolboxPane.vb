@@ -687,14 +687,14 @@ Imports gfThemes
     End Sub
 
     '------=------=------=------=------=------=------=------=------=------=------=------=------=------=------
-    ' Name:         btmScrollDown_Paint   Protocol added: 2002 Feb
-    '               btmScrollUp_Paint     Protocol added: 2002 Feb
+    ' Name:         btnScrollDown_Paint   Protocol added: 2002 Feb
+    '               btnScrollUp_Paint     Protocol added: 2002 Feb
     ' Description:  Trigger a painting of the arrow triangle.
     '------=------=------=------=------=------=------=------=------=------=------=------=------=------=------
-    Private Sub btmScrollDown_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles btnScrollDown.Paint
+    Private Sub btnScrollDown_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles btnScrollDown.Paint
         paintArrow(btnScrollDown, e, btnScrollDown.Enabled)
     End Sub
-    Private Sub btmScrollUp_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles btnScrollUp.Paint
+    Private Sub btnScrollUp_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles btnScrollUp.Paint
         paintArrow(btnScrollUp, e, btnScrollUp.Enabled)
     End Sub
 
@@ -708,7 +708,7 @@ Imports gfThemes
         _GroupPanel.Invalidate()
     End Sub
 
-    Private Sub btmScrollUp_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnScrollUp.Resize
+    Private Sub btnScrollUp_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnScrollUp.Resize
         btnScrollUp.Invalidate()
 
     End Sub
