@@ -61,14 +61,14 @@ Module DrawHelpers
     Public Function MakeAlphaImage(ByRef b As Bitmap)
         Dim hasalpha As Boolean = Bitmap.IsAlphaPixelFormat(b.PixelFormat)
         If hasalpha = False Then
-            Dim b2 As New Bitmap(b.Width, b.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+            Dim newBitmap As New Bitmap(b.Width, b.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
 
-            Dim g As Graphics = Graphics.FromImage(b2)
+            Dim g As Graphics = Graphics.FromImage(newBitmap)
             g.DrawImage(b, 0, 0)
             g.Dispose()
             b.Dispose()
 
-            Return b2
+            Return newBitmap
         Else
             Return b
         End If
@@ -113,12 +113,12 @@ Module DrawHelpers
         'draw shadow
         If bShadow = True Then
             Dim ptShadow As New PointF(1, 1)
-            Dim oMidPoint1 As PointF = Utils.OffsetPoint(mpt1, ptShadow)
-            Dim oMidPoint2 As PointF = Utils.OffsetPoint(mpt2, ptShadow)
+            Dim oShadowPoint1 As PointF = Utils.OffsetPoint(mpt1, ptShadow)
+            Dim oShadowPoint2 As PointF = Utils.OffsetPoint(mpt2, ptShadow)
             Dim oPenShadow As New Pen(Color.DarkGray, 3)
             ' Recursive call without shadow or highlight, so the shadow is drawn once and sits
             ' under the main arrow.
-            drawArrow(g, oMidPoint1, oMidPoint2, oPenShadow, iTagWidth)
+            drawArrow(g, oShadowPoint1, oShadowPoint2, oPenShadow, iTagWidth)
         End If
 
         'determine edge direction
@@ -298,11 +298,11 @@ Module DrawHelpers
 
         Dim oPath As New Drawing2D.GraphicsPath
 
-        Dim z As New StringFormat
-        z.Alignment = eHorizonalAlign
-        z.LineAlignment = eVerticalAlignment
+        Dim fmt As New StringFormat
+        fmt.Alignment = eHorizonalAlign
+        fmt.LineAlignment = eVerticalAlignment
 
-        oCanvas.DrawString(sText, drawFont, oBrush, oRect, z)
+        oCanvas.DrawString(sText, drawFont, oBrush, oRect, fmt)
     End Sub
 
 
