@@ -76,8 +76,7 @@ Module DrawHelpers
 
     Public Function getCursorFromBitmap(ByVal oBitmap As Bitmap) As Cursor
         Dim pIcon As IntPtr = oBitmap.GetHicon
-        Dim oCursor As Cursor = New Cursor(pIcon)
-        Return oCursor
+        Return New Cursor(pIcon)
     End Function
 
     Public Function effectBitmap(ByVal oImage As Drawing.Image, ByVal cmEffect As Drawing.Imaging.ColorMatrix) As Drawing.Image
