@@ -391,7 +391,7 @@ Public Class Utils
         Dim i As Long
         Dim dNext As Date
         Dim dDayStart As Date
-        Dim iDekno As Integer
+        Dim iWeekday As Integer
         Dim sDay As String
         Dim iTodaysWeekday As Long
 
@@ -436,10 +436,10 @@ Public Class Utils
         For iDayOffs = 0 To 8
             'create run date for current offset
             dNext = CType(FormatDateTime(DateAdd("d", iDayOffs, dDayStart), DateFormat.LongDate) & " " & sTime, Date)
-            iDekno = Weekday(dNext, FirstDayOfWeek.Sunday) 'get the current weekday
+            iWeekday = Weekday(dNext, FirstDayOfWeek.Sunday) 'get the current weekday
 
             'check if this weekday is required and that it is after the lastrun date
-            If abWeekdays(iDekno) = True Then
+            If abWeekdays(iWeekday) = True Then
                 ' Strictly later than the last run, so a run exactly at the scheduled time moves
                 ' on to the next allowed day.
                 If dNext > dLastRun Then
