@@ -1087,15 +1087,15 @@ Public Class Utils
     ''' </summary>
     Public Shared Function checkBracesMatch(ByVal sStrValue As String) As Boolean
         ' checks to see if matching braces in expression, then
-        Dim iLClub As Integer
-        Dim iRClub As Integer
+        Dim iLBraces As Integer
+        Dim iRBraces As Integer
 
         'Total up the braces
-        iLClub = Regex.Matches(sStrValue, Regex.Escape("{")).Count
-        iRClub = Regex.Matches(sStrValue, Regex.Escape("}")).Count
+        iLBraces = Regex.Matches(sStrValue, Regex.Escape("{")).Count
+        iRBraces = Regex.Matches(sStrValue, Regex.Escape("}")).Count
 
         'check they are the same - returns false if not.
-        Return (iLClub = iRClub)
+        Return (iLBraces = iRBraces)
     End Function
 
 End Class
