@@ -104,11 +104,11 @@ Public Module DrawHelpers
         ByVal iTagWidth As Integer, Optional ByVal bShadow As Boolean = False, Optional ByVal oHighlightPen As Pen = Nothing)
 
         If bShadow Then
-            Dim colarrowShadow As PointF = New PointF(1, 1)
+            Dim ptShadowOffset As PointF = New PointF(1, 1)
             Dim penArrrowShadow As New Pen(Color.DarkGray, 3)
             ' Shadow is drawn first, offset by (1,1), so it sits underneath. Passing False stops
             ' the recursion after one level.
-            drawArrow(g, OffsetPoint(mpt1, colarrowShadow), OffsetPoint(mpt2, colarrowShadow), penArrrowShadow, iTagWidth, False)
+            drawArrow(g, OffsetPoint(mpt1, ptShadowOffset), OffsetPoint(mpt2, ptShadowOffset), penArrrowShadow, iTagWidth, False)
         End If
 
         Dim direction As arrow_direction = GetArrowDirection(mpt1, mpt2)
