@@ -271,8 +271,7 @@ Public Module DrawHelpers
 
             ' The transform now carries the position, so the text box is drawn from the local
             ' origin.
-            Dim oLocalBounds As RectangleF = New RectangleF(0, 0, oBounds.Width, oBounds.Height)
-            oBounds = oLocalBounds
+            oBounds = New RectangleF(0, 0, oBounds.Width, oBounds.Height)
 
             DrawStringOutlined(sText, oBounds, g, oBrush, penOutliner, font, horizontalTextAlign, StringAlignment.Center)
 

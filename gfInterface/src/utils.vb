@@ -857,10 +857,7 @@ Public Class Utils
     Public Shared Function GetMidPoint(ByVal oRect As RectangleF) As PointF
         'Purpose: 	return the point given by the middle's x and y coordinates
         'Created: Mar 04, 99
-        Dim ptCenter As New PointF
-
-        ptCenter = New PointF(oRect.Width / 2, oRect.Height / 2)
-        Return ptCenter
+        Return New PointF(oRect.Width / 2, oRect.Height / 2)
 
     End Function
 
