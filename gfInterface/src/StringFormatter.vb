@@ -140,7 +140,7 @@ Partial Public Class Utils
             Dim iDay As Integer
 
             sFormat = sFormat.Replace("w", "\dow")
-            sString = CType(dArg, IFormattable).ToString(sFormat, formatProvider)
+            sString = dArg.ToString(sFormat, formatProvider)
             iDay = Int(dArg.DayOfWeek)
             If iDay = 0 Then iDay = 7
             Return sString.Replace("dow", iDay)
