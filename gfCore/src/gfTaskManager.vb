@@ -6,7 +6,6 @@ Imports System.Collections
 Imports System.Runtime.Remoting.Lifetime
 Imports gfInterface
 Imports gfInterface.gfComInterface
-Imports gfCore.Utils_Errors
 
 Public Class gfTaskManager
     Inherits MarshalByRefObject
