@@ -214,17 +214,17 @@ Public MustInherit Class gfTrigger
                 Else
                     mdNextRun = CalcNextRunTime(mdLastRun, msWhen)              '   Initialise the workload timings
                 End If
-                Dim iTasks As Integer
+                Dim iSleepMs As Integer
                 Do
                     If mdNextRun > Now() Then
                         ' DateDiff truncates to whole seconds. For example, a run due in 90.7 s
                         ' gives 90 000 ms plus the RandomNumber(1000) offset. A pass sleeps a day at
                         ' most, and the next pass looks at the clock again.
-                        iTasks = Math.Min(DateDiff(DateInterval.Second, Now(), mdNextRun), 86400) * 1000 + RandomNumber(1000)    '   Sleep until start
+                        iSleepMs = Math.Min(DateDiff(DateInterval.Second, Now(), mdNextRun), 86400) * 1000 + RandomNumber(1000)    '   Sleep until start
                         ' RequestStop interrupts this sleep; the stop flag is then seen below, so
                         ' on_stop and Stopping still run.
                         Try
-                            Threading.Thread.Sleep(iTasks)
+                            Threading.Thread.Sleep(iSleepMs)
                         Catch ex As Threading.ThreadInterruptedException
                         End Try
                     ElseIf Not (meStatus = eTaskThreadStatus.working Or mbStopRequested) Then
