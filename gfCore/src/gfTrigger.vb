@@ -209,7 +209,7 @@ Public MustInherit Class gfTrigger
                 ' mdLastRun still holds the default Date until a job has completed, so the first
                 ' start fires at once. A later start of the same object carries on from the last
                 ' run.
-                If mdLastRun = #12:00:00 AM# Then
+                If mdLastRun = null_datetime Then
                     mdNextRun = Now
                 Else
                     mdNextRun = CalcNextRunTime(mdLastRun, msWhen)              '   Initialise the workload timings
