@@ -84,9 +84,7 @@ Public Class gfTaskManager
 
     Public Function GetPluginsXML(ByVal bWriteImages As Boolean) As String
 
-        Dim sReturn As String = PlugInManager.GetXML(bWriteImages)
-
-        Return sReturn
+        Return PlugInManager.GetXML(bWriteImages)
 
     End Function
 
