@@ -142,9 +142,7 @@ Public Class gfEventHandler
       Throw New Exception("Event " & sEventName & " .")
     End If
 
-    Dim oMultiStringArr As gfEventClass = vMember.GetValue(oParentObj)
-
-    Return oMultiStringArr
+    Return vMember.GetValue(oParentObj)
 
   End Function
 #End Region
