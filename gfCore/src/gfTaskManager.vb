@@ -93,7 +93,7 @@ Public Class gfTaskManager
 
         Dim oTaskThread As gfTrigger
         Dim dTimeOut As Date
-        Dim lobj As Integer
+        Dim iPos As Integer
 
         Try
             DisposeTaskList = False
@@ -108,8 +108,8 @@ Public Class gfTaskManager
 
             ' give all the threads a little while longer to exit nicely
             Do
-                For lobj = moTaskList.Count - 1 To 0 Step -1
-                    oTaskThread = CType(moTaskList.Item(lobj), gfTrigger)
+                For iPos = moTaskList.Count - 1 To 0 Step -1
+                    oTaskThread = CType(moTaskList.Item(iPos), gfTrigger)
                     System.Windows.Forms.Application.DoEvents()
 
                     If disposeTaskThread(oTaskThread) Then
