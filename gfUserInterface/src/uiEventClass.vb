@@ -48,16 +48,16 @@ Public NotInheritable Class uiEventClass
     ''' </summary>
     Default Public ReadOnly Property ValueHint(ByVal oParentObj As uiTool) As String
         Get
-            Dim t As Integer
-            t = msValueHint.IndexOf("{")
-            If t > -1 Then
-                Dim x As Integer
-                x = msValueHint.IndexOf("}")
+            Dim iOpenBrace As Integer
+            iOpenBrace = msValueHint.IndexOf("{")
+            If iOpenBrace > -1 Then
+                Dim iCloseBrace As Integer
+                iCloseBrace = msValueHint.IndexOf("}")
                 Dim sParam As String
-                sParam = msValueHint.Substring(t + 1, x - t - 1)
+                sParam = msValueHint.Substring(iOpenBrace + 1, iCloseBrace - iOpenBrace - 1)
                 Dim sValue As String
                 sValue = oParentObj.GetParameterValue(sParam)
-                Return msValueHint.Substring(0, t) & sValue & msValueHint.Substring(x + 1)
+                Return msValueHint.Substring(0, iOpenBrace) & sValue & msValueHint.Substring(iCloseBrace + 1)
             Else
 
                 Return msValueHint
