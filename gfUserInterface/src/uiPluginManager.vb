@@ -64,9 +64,9 @@ Public Class uiPlugInClass
         Dim sbase64 As String
         Dim oImage As Image
 
-        Dim opluginNode As XmlNode = oNode.SelectSingleNode("image")
-        If Not opluginNode Is Nothing Then
-            sbase64 = opluginNode.InnerText
+        Dim oImageNode As XmlNode = oNode.SelectSingleNode("image")
+        If Not oImageNode Is Nothing Then
+            sbase64 = oImageNode.InnerText
             If Not sbase64 Is Nothing AndAlso sbase64.Length > 0 Then
                 oImage = ConvertBase64ToImage(sbase64)
                 moNonTransparentImage = oImage
@@ -330,14 +330,14 @@ Public Class uiPlugInClass
         Get
 
             Dim sTooltip As String
-            Dim ot As uiValueClass
+            Dim oValue As uiValueClass
             sTooltip = Caption & IIf(IsAction, " Action", " Trigger")
             If Description.Length > 0 Then sTooltip &= vbCrLf & Description
 
             If malValues.Count > 0 Then
                 sTooltip &= vbCrLf & "Values Defined:"
-                For Each ot In malValues
-                    sTooltip &= vbCrLf & " {" & ot.Name & "}  - " & ot.Description
+                For Each oValue In malValues
+                    sTooltip &= vbCrLf & " {" & oValue.Name & "}  - " & oValue.Description
                 Next
             End If
 
