@@ -147,17 +147,17 @@ Public NotInheritable Class uiParameterClass
         Dim ssValues() As String
         Dim ssLabels() As String
         Dim savFormat() As String
-        Dim ssTemp As String
+        Dim sPair As String
         Dim sAtt As String
         Dim sValue As String
         If sFormat.Length > 0 Then
             savFormat = sFormat.Split("|")
-            For Each ssTemp In savFormat
-                i = ssTemp.IndexOf("=")
+            For Each sPair In savFormat
+                i = sPair.IndexOf("=")
                 If i >= 0 Then
-                    sAtt = ssTemp.Substring(0, i).ToLower
+                    sAtt = sPair.Substring(0, i).ToLower
                     ' The split is at the first "=", so a value may itself contain "=".
-                    sValue = ssTemp.Substring(i + 1)
+                    sValue = sPair.Substring(i + 1)
                     Select Case sAtt
                         Case "dropdownvalues"
                             sDropDownValues = sValue
