@@ -532,7 +532,7 @@ Public MustInherit Class uiTool
         Clipboard.SetDataObject(Me.getXML, True)
     End Sub
 
-    Public Sub RemapEvents(ByRef moOldTool As uiTool, ByRef oMappings As DataTable)
+    Public Sub RemapEvents(ByRef oOldTool As uiTool, ByRef oMappings As DataTable)
         Dim sHandler As String
         Dim sHandlerValue As String
         Dim sEvent As String
@@ -549,9 +549,9 @@ Public MustInherit Class uiTool
             ' go when the old tool is deleted.
             If sHandler <> "Delete Child Actions" Then
                 ' Rows whose old event has no matching handler are skipped.
-                Dim oLooseAction As uiEventHandler = moOldTool.FindEventHandler(sEvent, sEventValue)
-                If Not oLooseAction Is Nothing Then
-                    Dim oLooseList As ArrayList = oLooseAction.ActionList()
+                Dim oOldHandler As uiEventHandler = oOldTool.FindEventHandler(sEvent, sEventValue)
+                If Not oOldHandler Is Nothing Then
+                    Dim oLooseList As ArrayList = oOldHandler.ActionList()
                     ' The old handler's action list is attached to a new handler on this tool,
                     ' for the event named in the mapping.
                     Me.AddEventHandler(moPlugIn.GetEvent(sHandler), sHandlerValue, oLooseList)
