@@ -278,11 +278,11 @@ Public Class uiServerConnectionManager
     Public Function DisconnectAllServers() As Boolean
 
         Dim iLoop As Integer
-        Dim sTimeout As Object
+        Dim dtTimeout As Object
 
         Dim oServer As uiServer
 
-        sTimeout = Now().AddSeconds(5)
+        dtTimeout = Now().AddSeconds(5)
 
         ' try to shut down any local virtual servers gracefully
         Do
@@ -295,7 +295,7 @@ Public Class uiServerConnectionManager
                 End Try
             Next
             Threading.Thread.Sleep(500)
-        Loop While Now() < sTimeout And malServers.Count > 0
+        Loop While Now() < dtTimeout And malServers.Count > 0
 
         If malServers.Count = 0 Then
             Return True
