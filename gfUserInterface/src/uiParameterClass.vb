@@ -51,8 +51,7 @@ Public NotInheritable Class uiParameterClass
     End Property
     Public ReadOnly Property Description() As String
         Get
-            Dim sRetVal As String = msDescription
-            Return sRetVal
+            Return msDescription
         End Get
     End Property
     Public ReadOnly Property Units() As String

@@ -410,9 +410,7 @@ Public Class uiMissingPlugInClass
     ''' </summary>
     Public Overrides Function GetEvent(ByVal sName As String) As uiEventClass
 
-        Dim oEvent As uiEventClass
-        oEvent = New uiEventClass(sName)
-        Return oEvent
+        Return New uiEventClass(sName)
     End Function
 
 End Class

@@ -289,8 +289,7 @@ Public NotInheritable Class uiServer
             ' This test matches on the text of the exception message. Any other failure, or other
             ' wording, is reported as an error instead of a warning.
             If ex.Message.IndexOf("The underlying connection was closed") > -1 Then
-                Dim sw As String = "The remote server is not running or cannot be contacted over the network."
-                RaiseMessage(sw & vbNewLine & FormatError(ex), egfMessageCodes.gfWarning)
+                RaiseMessage("The remote server is not running or cannot be contacted over the network." & vbNewLine & FormatError(ex), egfMessageCodes.gfWarning)
             Else
                 RaiseError(ex, "Couldn't connect to server")
             End If

@@ -597,9 +597,7 @@ Public MustInherit Class uiTool
     End Function
 
     Public Overrides Function CalculatePositions(ByVal ptOffset As System.Drawing.Point) As System.Drawing.RectangleF
-        Dim oColours As gfThemes.gfTheme = ui.CurrentTheme
-
-        Dim sizeTool As SizeF = oColours.getToolTouchRect(If(moPlugIn Is Nothing, ui.ToolIcon_Missing, moPlugIn.Image))
+        Dim sizeTool As SizeF = ui.CurrentTheme.getToolTouchRect(If(moPlugIn Is Nothing, ui.ToolIcon_Missing, moPlugIn.Image))
         mrectfElement = New RectangleF(ptOffset.X, ptOffset.Y, sizeTool.Width, sizeTool.Height)
 
         ' Event handlers are laid out one spacing to the right of the tool, stacked downwards.
