@@ -666,7 +666,6 @@ Public NotInheritable Class uiServer
 
     Public Overrides Function CalculatePositions(ByVal ptOffset As Point) As RectangleF
         'Background rectangle starts at the offset.
-        Dim iOffsetY As Int32 = ptOffset.Y
         With mfrmServerForm.panFlowchart
             ' The server rectangle starts as the whole flowchart panel, so the unions below can
             ' only grow it past the panel, never shrink it.

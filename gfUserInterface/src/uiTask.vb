@@ -67,7 +67,6 @@ Public NotInheritable Class uiTask
     ''' result.
     ''' </summary>
     Public Overrides Function CalculatePositions(ByVal ptOffset As Point) As RectangleF
-        Dim iTempY As Integer = ptOffset.Y
         mrectTask = New RectangleF(ptOffset.X, ptOffset.Y + 5, 200, 50)
         ' first recalculate the trigger (which is where the logic happend
         ptOffset.Offset(15, CInt(ui.taskTitleBarHeight + ui.taskTitleBarHeight / 2))
