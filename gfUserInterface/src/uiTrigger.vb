@@ -59,7 +59,7 @@ Public NotInheritable Class uiTrigger
         Dim oMainMenuItem As MenuItem
 
         'Generate Menu
-        oMainMenuItem = CType(oMenu.AddMenuItem("Trigger", Not (oMenu.IsDroppedTrigger = False AndAlso oMenu.IsBeingDropped = True)), MenuItem)
+        oMainMenuItem = oMenu.AddMenuItem("Trigger", Not (oMenu.IsDroppedTrigger = False AndAlso oMenu.IsBeingDropped = True))
         oMenu.AddMenuItem(oMainMenuItem, eUiMenuCommand.Help, Not (oMenu.IsDroppedTrigger = False AndAlso oMenu.IsBeingDropped = True))
         oMenu.AddMenuItem(oMainMenuItem, eUiMenuCommand.Replace, Not oMenu.IsBeingDropped Or oMenu.IsDroppedTrigger)
 
