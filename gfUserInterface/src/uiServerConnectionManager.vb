@@ -179,11 +179,11 @@ Public Class uiServerConnectionManager
                 '   See if I can start the engine
                 If Not ui.IsEngineRunning() Then
                     If MsgBox("The NORROFEN Engine is not running on this machine." & vbNewLine & _
-                                   "Would you like to start it now?", 36) = MsgBoxResult.Yes Then
+                                   "Would you like to start it now?", MsgBoxStyle.YesNo + MsgBoxStyle.Question) = MsgBoxResult.Yes Then
                         If ui.StartEngine Then
-                            MsgBox("To start the NORROFEN Engine with this machine, add a short-cut to NORROFENEngine.exe into the Start Up menu", 64)
+                            MsgBox("To start the NORROFEN Engine with this machine, add a short-cut to NORROFENEngine.exe into the Start Up menu", MsgBoxStyle.Information)
                         Else
-                            MsgBox("Was not able to start the NORROFEN Engine on this machine.  Please check the installation is correct, and the licence has not expired.", 16)
+                            MsgBox("Was not able to start the NORROFEN Engine on this machine.  Please check the installation is correct, and the licence has not expired.", MsgBoxStyle.Critical)
                             Exit Function
                         End If
                     Else
@@ -212,7 +212,7 @@ Public Class uiServerConnectionManager
             End If
 
         Else
-            MsgBox("Already connected to server " & sServer & ".", 48, "Connect to Server")
+            MsgBox("Already connected to server " & sServer & ".", MsgBoxStyle.Exclamation, "Connect to Server")
         End If
 
         Return bRet
