@@ -503,7 +503,7 @@ Public NotInheritable Class uiEventHandler
         Return bAction
     End Function
 
-    ' 7. Gets all the possible values that this task can have
+    ' Gets all the possible values that this task can have
     ' oChildSub ... Action being added. Id a value of Nothing is passed then
     '               it is assumed that all children are to be considered
     Public Sub GetAllowedValues(ByRef asAllowedValues As ArrayList, ByRef oChildAction As uiAction, ByRef iLevel As Integer)
