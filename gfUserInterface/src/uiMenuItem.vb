@@ -139,16 +139,16 @@ Public Class uiMenuItem
         ' Layout: includes a margin of 30 pixels down the left hand side of each menu for the icon
         Dim oMenu As MenuItem
         Dim sText() As String
-        Dim eSize As SizeF
+        Dim sizeText As SizeF
 
         oMenu = CType(sender, MenuItem)
         sText = oMenu.Text.Split(","c)
         ' Only the text before the first comma is measured, and & is removed because it takes no
         ' width once shown as an underline.
-        eSize = e.Graphics.MeasureString(sText(0).Replace("&", ""), SystemInformation.MenuFont)
+        sizeText = e.Graphics.MeasureString(sText(0).Replace("&", ""), SystemInformation.MenuFont)
 
         ' The extra 30 pixels is the icon column, and drawing starts its text at the same 30.
-        e.ItemWidth = eSize.Width + 30
+        e.ItemWidth = sizeText.Width + 30
 
         ' Set custom height depending on whether the menu item dropped is a seperator or not
         If oMenu.Text = "-" Then
