@@ -603,7 +603,7 @@ Public Class frmMain
         Dim oItem As System.Windows.Forms.MenuItem
         Dim oNUD As System.Windows.Forms.NumericUpDown
         Dim oButton As System.Windows.Forms.ToolBarButton
-        Dim oFictionalMenu As System.Windows.Forms.MenuItem
+        Dim oButtonMenu As System.Windows.Forms.MenuItem
 
         'Set toolbar items to the same state as the menu items:
         For Each oControl In oMainControl.Controls
@@ -623,12 +623,12 @@ Public Class frmMain
         If TypeOf oMainControl Is ToolBar Then
             For Each oButton In CType(oMainControl, ToolBar).Buttons
                 If TypeOf oButton.Tag Is MenuItem Then
-                    oFictionalMenu = CType(oButton.Tag, MenuItem)
-                    oButton.Enabled = (oFictionalMenu.Enabled And oFictionalMenu.Visible)
+                    oButtonMenu = CType(oButton.Tag, MenuItem)
+                    oButton.Enabled = (oButtonMenu.Enabled And oButtonMenu.Visible)
                     If oButton.Style = ToolBarButtonStyle.ToggleButton Then
-                        oButton.Pushed = oFictionalMenu.Checked
+                        oButton.Pushed = oButtonMenu.Checked
                     End If
-                    oButton.ToolTipText = oFictionalMenu.Text
+                    oButton.ToolTipText = oButtonMenu.Text
                 Else
                     oButton.Enabled = False
 
