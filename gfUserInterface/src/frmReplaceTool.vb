@@ -89,8 +89,8 @@ Public Class frmReplaceTool
         Dim tsMaps As DataGridTableStyle
         Dim colComboBox As DataGridComboBoxColumn
         Dim colNewValue As DataGridTextBoxColumn
-        Dim colhand1 As DataGridTextBoxColumn
-        Dim colhand2 As DataGridTextBoxColumn
+        Dim colOldValue As DataGridTextBoxColumn
+        Dim colOldEvent As DataGridTextBoxColumn
 
         tsMaps = New DataGridTableStyle()
         ' Must equal the DataTable name "Mappings", or the grid ignores this style.
@@ -98,17 +98,17 @@ Public Class frmReplaceTool
 
         ' Styles are added in the same order as the DataTable columns, because AutoSize finds each
         ' style by column ordinal.
-        colhand2 = New DataGridTextBoxColumn()
-        colhand2.MappingName = "OldEvent"
-        colhand2.HeaderText = "Old Event"
-        colhand2.Width = 100
-        tsMaps.GridColumnStyles.Add(colhand2)
+        colOldEvent = New DataGridTextBoxColumn()
+        colOldEvent.MappingName = "OldEvent"
+        colOldEvent.HeaderText = "Old Event"
+        colOldEvent.Width = 100
+        tsMaps.GridColumnStyles.Add(colOldEvent)
 
-        colhand1 = New DataGridTextBoxColumn()
-        colhand1.MappingName = "OldEventValue"
-        colhand1.HeaderText = "Value"
-        colhand1.Width = 40
-        tsMaps.GridColumnStyles.Add(colhand1)
+        colOldValue = New DataGridTextBoxColumn()
+        colOldValue.MappingName = "OldEventValue"
+        colOldValue.HeaderText = "Value"
+        colOldValue.Width = 40
+        tsMaps.GridColumnStyles.Add(colOldValue)
 
 
         'Create a new DataGridComboBoxColumn & add it to the table style
