@@ -394,10 +394,10 @@ Public Class frmDocServer
         End Try
     End Sub
 
-    Private Sub Zoom(ByVal sngDelta As Single)
+    Private Sub Zoom(ByVal sngScaleFactor As Single)
         If moServer Is Nothing Or Me.moDrawOptions Is Nothing Then Return
 
-        moDrawOptions.ScaleFactor = sngDelta
+        moDrawOptions.ScaleFactor = sngScaleFactor
         RedrawWorkflows(True)
     End Sub
 
