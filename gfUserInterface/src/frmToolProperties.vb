@@ -61,7 +61,7 @@ Public Class frmToolProperties
             lbValues.Visible = False
 
             ' Create a common RHS for delegation
-            Dim UIEventHandlerImage As New System.EventHandler(AddressOf cmdParamComment_Click)
+            Dim cmdParamCommentHandler As New System.EventHandler(AddressOf cmdParamComment_Click)
             Dim cmdAddValueHandler As New System.EventHandler(AddressOf cmdAddValue_Click)
 
             '================================================
@@ -80,7 +80,7 @@ Public Class frmToolProperties
             If TypeOf moSelectedElement Is uiTask Then
                 Dim oTask As uiTask = moSelectedElement
                 oTask.AppendAllSettings(malParameters)
-                PropertyUtils.DrawParameters(moClientSettings, panParams, malParameters, True, toolTip, lblParameters, UIEventHandlerImage, cmdAddValueHandler)
+                PropertyUtils.DrawParameters(moClientSettings, panParams, malParameters, True, toolTip, lblParameters, cmdParamCommentHandler, cmdAddValueHandler)
                 ShowEnabled(True, oTask.ParentTask.Enabled)
                 oTask = Nothing
 
@@ -113,7 +113,7 @@ Public Class frmToolProperties
                 lbValues.ResumeLayout()
 
                 oTool.AppendSettings(malParameters)
-                PropertyUtils.DrawParameters(moClientSettings, panParams, malParameters, False, toolTip, lblParameters, UIEventHandlerImage, cmdAddValueHandler)
+                PropertyUtils.DrawParameters(moClientSettings, panParams, malParameters, False, toolTip, lblParameters, cmdParamCommentHandler, cmdAddValueHandler)
 
                 oTool = Nothing
                 ShowEnabled(False, False)
