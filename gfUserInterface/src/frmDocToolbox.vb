@@ -43,10 +43,10 @@ Public Class ToolboxPaneComparer : Implements IComparer
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
         ' Non-pane objects compare equal.
         If TypeOf x Is frmDocToolboxPane And TypeOf y Is frmDocToolboxPane Then
-            Dim x1, y1 As frmDocToolboxPane
-            x1 = CType(x, frmDocToolboxPane)
-            y1 = CType(y, frmDocToolboxPane)
-            Compare = String.Compare(x1.Text, y1.Text)
+            Dim oPaneX, oPaneY As frmDocToolboxPane
+            oPaneX = CType(x, frmDocToolboxPane)
+            oPaneY = CType(y, frmDocToolboxPane)
+            Compare = String.Compare(oPaneX.Text, oPaneY.Text)
         Else
             Compare = 0
         End If
