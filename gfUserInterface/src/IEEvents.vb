@@ -91,7 +91,7 @@ Public Class IEEvents2
                     ' An empty body makes Substring throw, which ends in FormError.
                     sValue = sValue.Substring(0, sValue.Length - 1)
                     Dim oValues As String() = sValue.Split("&"c)
-                    Dim oWhen As gfComInterface.SettingsGroupMessage
+                    Dim oGroupMessage As gfComInterface.SettingsGroupMessage
                     Dim oSGM As gfComInterface.SettingsGroupMessage
 
                     For Each l In oValues
@@ -102,8 +102,8 @@ Public Class IEEvents2
                             ' Messages of one group are merged, in form order, into the first
                             ' one seen.
                             If htAllSubmission.Contains(oSGM.HandlerGroup) Then
-                                oWhen = CType(htAllSubmission.Item(oSGM.HandlerGroup), gfComInterface.SettingsGroupMessage)
-                                oWhen.Add(oSGM)
+                                oGroupMessage = CType(htAllSubmission.Item(oSGM.HandlerGroup), gfComInterface.SettingsGroupMessage)
+                                oGroupMessage.Add(oSGM)
                             Else
                                 htAllSubmission.Add(oSGM.HandlerGroup, oSGM)
                             End If
