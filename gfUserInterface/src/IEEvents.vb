@@ -171,7 +171,7 @@ Public Class IEEvents2
             ' earlier one.
             icp.Advise(iee, frmToolProperties.dwCookie2)
 
-            Dim mmmDocumentEventsImp As mshtml.HTMLDocumentEvents2_Event = CType(oHTMLDoc, mshtml.HTMLDocumentEvents2_Event)
+            Dim oDocumentEvents As mshtml.HTMLDocumentEvents2_Event = CType(oHTMLDoc, mshtml.HTMLDocumentEvents2_Event)
 
             mbEventSetup = True
         Catch ex As System.Exception
