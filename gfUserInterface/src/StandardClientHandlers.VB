@@ -20,7 +20,7 @@ Friend Class StandardClientHandlers
         Dim aParts() As String
         Dim sPartType As String
         Dim sPart As String
-        Dim oSGM As SettingsControlMessage
+        Dim oControl As SettingsControlMessage
 
         Dim aIntervals(7, 1) As String
         aIntervals(0, 0) = "s"
@@ -70,20 +70,20 @@ Friend Class StandardClientHandlers
         If oMessages.Request = "change" Or oMessages.Request = "submit" Then
 
             'set available control wich need update
-            For Each oSGM In oMessages.malMessages
-                Select Case oSGM.ControlId
+            For Each oControl In oMessages.malMessages
+                Select Case oControl.ControlId
                     Case "type"
-                        bEveryNotAt = (oSGM.Value = "EVERY")
+                        bEveryNotAt = (oControl.Value = "EVERY")
                     Case "interval"
-                        sInterval = oSGM.Value
+                        sInterval = oControl.Value
                     Case "intervaltype"
-                        sIntervalType = oSGM.Value
+                        sIntervalType = oControl.Value
                     Case "timehours"
-                        sHour = oSGM.Value
+                        sHour = oControl.Value
                     Case "timemins"
-                        sMin = oSGM.Value
+                        sMin = oControl.Value
                     Case "day"
-                        sDays = oSGM.Value
+                        sDays = oControl.Value
                 End Select
             Next
 
