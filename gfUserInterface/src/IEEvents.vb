@@ -43,7 +43,7 @@ Public Class IEEvents2
         ' save source of events and hook them up now
         m_ie = ie
         Dim icpc As UCOMIConnectionPointContainer = _
-        CType(CType(ie, AxHost).GetOcx(), UCOMIConnectionPointContainer)
+        CType(ie.GetOcx(), UCOMIConnectionPointContainer)
 
         Dim eventsGuid As Guid = GetType(SHDocVw.DWebBrowserEvents2).GUID
         ' http://msdn.microsoft.com/archive/default.asp?url=/archive/en-us/dnbda/html/bdadotnetarch09.asp

@@ -716,7 +716,7 @@ Public Class frmMain
 
     Private Sub mnuViewLogWindow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuViewLogWindow.Click
         ' Checked holds the current state, so the click passes its inverse.
-        ShowLog(Not CBool(mnuViewLogWindow.Checked), False)
+        ShowLog(Not mnuViewLogWindow.Checked, False)
     End Sub
 
     Private Sub mnuViewToolbox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuViewToolbox.Click

@@ -145,7 +145,7 @@ Public Class frmReplaceTool
         If dgData.DataSource Is Nothing Then Throw e
         If TypeOf dgData.DataSource Is DataSet Then
             dsData = CType(dgData.DataSource, DataSet)
-            dtData = CType(dsData.Tables(dgData.DataMember), DataTable)
+            dtData = dsData.Tables(dgData.DataMember)
         ElseIf TypeOf dgData.DataSource Is DataTable Then
             dtData = CType(dgData.DataSource, DataTable)
         Else
@@ -171,7 +171,7 @@ Public Class frmReplaceTool
             ' not considered.
             For intRow = 0 To dgData.VisibleRowCount - 2
                 For Each colData In dtData.Columns
-                    rowData = dtData.Rows(CInt(intRow))
+                    rowData = dtData.Rows(intRow)
                     szData = graphData.MeasureString(rowData.Item(colData.Ordinal()).ToString(), dgData.Font)
                     dgData.TableStyles(0).GridColumnStyles(colData.Ordinal()).Width = CInt(Math.Max(szData.Width + dblPadding, dgData.TableStyles(0).GridColumnStyles(colData.Ordinal()).Width))
                 Next
