@@ -4,7 +4,6 @@ Imports System.Drawing.Printing
 Imports gfInterface
 Imports System.Windows.Forms
 Imports Toolbox
-Imports Toolbox.Utilities
 
 ''' <summary>
 ''' Dockable document window showing one server's workflow; it maps the main toolbar onto its own

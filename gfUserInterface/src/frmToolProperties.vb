@@ -1,6 +1,4 @@
 Imports gfInterface.Utils
-Imports gfInterface.sharedFunctions
-Imports gfInterface.mshtmlAPI
 Imports gfUserInterface.ui
 Imports mshtml
 

@@ -11,13 +11,12 @@ Imports System.Management
 Imports System.Windows.Forms
 Imports System.Threading
 Imports System.Drawing
-Imports ShouGun.RebarDotNet
+Imports RebarDotNet
 Imports gfInterface.Utils
 Imports gfInterface.Utils_Errors
 Imports gfInterface.security
 Imports Microsoft
 Imports Toolbox
-Imports Toolbox.Utils
 Imports WeifenLuo.WinFormsUI
 #End Region
 
