@@ -107,6 +107,14 @@ Public MustInherit Class gfTheme
     Public MustOverride Function getToolTouchRect(ByRef oToolIcon As Image) As SizeF
     Public MustOverride Sub OnPaintTool(ByRef g As Graphics, ByRef rectArea As RectangleF, ByRef oDrawStatus As DrawStatus, ByRef oToolIcon As Image, ByVal sLabel As String, ByVal oBackCol As Color, ByVal oClipRect As Rectangle)
 
+    Private Shared _captionFonts As New Hashtable
+    Protected Function CaptionFont(ByVal iFontHeight As Integer) As Font
+        ' Size is in pixels, so the height does not follow the display DPI. One font per height is
+        ' made once and kept for both themes, instead of a new one for every paint.
+        If _captionFonts(iFontHeight) Is Nothing Then _captionFonts(iFontHeight) = New Font("Microsoft Sans Serif", iFontHeight, FontStyle.Regular, GraphicsUnit.Pixel)
+        Return _captionFonts(iFontHeight)
+    End Function
+
 #Region " Task Representation "
     Public MustOverride Sub OnPaintTaskContainer(ByRef g As Graphics, ByRef oDrawStatus As DrawStatus, ByRef rectTask As RectangleF)
     Public MustOverride Sub OnPaintTaskBackground(ByRef g As Graphics, ByRef oDrawStatus As DrawStatus, ByRef mrectTaskTitle As RectangleF, ByVal sCaption As String)

@@ -60,12 +60,6 @@ Public Class theme_blue_monday
         End Get
     End Property
 
-    Private Shared _captionFonts As New Hashtable
-    ' One font per height, made once and kept, instead of a new one for every paint.
-    Private Function CaptionFont(ByVal iFontHeight As Integer) As Font
-        If _captionFonts(iFontHeight) Is Nothing Then _captionFonts(iFontHeight) = New Font("Microsoft Sans Serif", iFontHeight, FontStyle.Regular, GraphicsUnit.Pixel)
-        Return _captionFonts(iFontHeight)
-    End Function
     Public Overrides Function getToolTouchRect(ByRef oToolIcon As System.Drawing.Image) As System.Drawing.SizeF
         ' Sets the area each tool takes: twice the icon width, and 1.5 times the icon height plus
         ' the caption gap. Example: a 32x32 icon gives 64 x 53.

@@ -82,14 +82,6 @@ Public Class theme_ruby_tuesday
     End Property
 
 
-    Private Shared _captionFonts As New Hashtable
-    Private Function CaptionFont(ByVal iFontHeight As Integer) As Font
-        ' Size is in pixels, so the height does not follow the display DPI. One font per height is
-        ' made once and kept, instead of a new one for every paint.
-        If _captionFonts(iFontHeight) Is Nothing Then _captionFonts(iFontHeight) = New Font("Microsoft Sans Serif", iFontHeight, FontStyle.Regular, GraphicsUnit.Pixel)
-        Return _captionFonts(iFontHeight)
-    End Function
-
 
 #End Region
 
